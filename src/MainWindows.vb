@@ -1,13 +1,6 @@
-Partial Public Class MainWindows
+Partial Public Class x5AL
     Inherits System.Windows.Forms.Form
 
-    Private MyRibbon As Object
-    Private butTranVentPedi As Object
-    Private butMenuTranPEDI As Object
-    Private butMenuTranVent As Object
-    Private ReadOnly butSalir As Object
-    Private ReadOnly butTranVentAPos As Object
-    Private ReadOnly butTranVentANeg As Object
 
     ''' <summary>
     ''' Applies the signed-in user's ribbon permissions in three ordered passes. User 999 skips
@@ -15,7 +8,7 @@ Partial Public Class MainWindows
     ''' </summary>
     Private Sub nSetAccesoXususRibbonRib()
 
-        Dim oPrincipal = New Object
+        Dim oPrincipal = New cAccesosRibbon
 
         oPrincipal.nAsignaNroFormularioRibbon()
 
@@ -141,7 +134,7 @@ Partial Public Class MainWindows
         ' The wait cursor covers the BoundLC call and is set back to Default once it returns.
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -152,7 +145,7 @@ Partial Public Class MainWindows
         Dim sElemento As String = e.Item.Caption
 
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -163,7 +156,7 @@ Partial Public Class MainWindows
         Me.Cursor = Cursors.WaitCursor
 
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -173,7 +166,7 @@ Partial Public Class MainWindows
 
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -182,7 +175,7 @@ Partial Public Class MainWindows
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
 
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -191,7 +184,7 @@ Partial Public Class MainWindows
 
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -201,7 +194,7 @@ Partial Public Class MainWindows
 
         Dim oForm As New Object
 
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -213,7 +206,7 @@ Partial Public Class MainWindows
 
         Dim oForm As New Object
 
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -225,7 +218,7 @@ Partial Public Class MainWindows
 
         Dim oForm As New Object
 
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -235,7 +228,7 @@ Partial Public Class MainWindows
 
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -243,7 +236,7 @@ Partial Public Class MainWindows
 
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
@@ -251,18 +244,24 @@ Partial Public Class MainWindows
 
         Me.Cursor = Cursors.WaitCursor
         Dim oForm As New Object
-        BoundLC(oForm, oForm.bAcceso)
+        OpenChildForm(oForm, oForm.bAcceso)
         Me.Cursor = Cursors.Default
 
     End Sub
 
     Private Sub InitializeComponent()
         Me.SuspendLayout()
+        CreaRibbon()
         '
         'MainWindows
         '
         Me.ClientSize = New System.Drawing.Size(996, 715)
         Me.Name = "MainWindows"
+        Me.IsMdiContainer = True
+        Me.Controls.Add(MyStatusBar)
+        Me.Controls.Add(MyRibbon)
+        AddHandler Me.Load, AddressOf StandarD2
+        AddHandler Me.KeyDown, AddressOf MainForm_KeyDown
         Me.ResumeLayout(False)
 
     End Sub

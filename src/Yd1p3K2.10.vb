@@ -7,7 +7,7 @@ Partial Public Class Yd1p3K2
     Private Sub AplicaVistaGuardada(ByVal idCabecera As Long, ByRef hayColumnasNuevas As Boolean, ByVal idFormulario As Long)
         Dim resultado As String = "0"
         Dim cuerpo As Object = New Object()
-        Dim datos As Object = New Object()
+        Dim datos As Object = New dsVistas()
         ' An empty grid clears bInicializaVistas, so GuardaVista will not store anything for it.
         If GridView1.Columns.Count = 0 Then
             bInicializaVistas = False
@@ -24,7 +24,7 @@ Partial Public Class Yd1p3K2
 
             If IsNothing(cuerpo) Then
                 hayColumnasNuevas = True
-                cuerpo = New Object()
+                cuerpo = New dtsVistaCue()
                 cuerpo.IdCab = idCabecera
                 cuerpo.Orden = c.VisibleIndex
                 cuerpo.OrdenInicial = c.AbsoluteIndex
@@ -67,14 +67,14 @@ Partial Public Class Yd1p3K2
             Dim resultado As String = "0"
             Dim cabecera As Object = New Object()
             Dim cuerpo As Object = New Object()
-            Dim datos As Object = New Object()
+            Dim datos As Object = New dsVistas()
             cabecera = b9E7Gxi()
 
             Dim columnas As New List(Of Object)()
             ' A header Id of 0 yields no rows, and then nothing is compared or stored.
             If cabecera.Id <> 0 Then
                 For Each c In GridView1.Columns
-                    cuerpo = New Object()
+                    cuerpo = New dtsVistaCue()
                     cuerpo.IdCab = cabecera.Id
                     cuerpo.Columna = c.FieldName
                     cuerpo.Orden = c.VisibleIndex
@@ -92,7 +92,7 @@ Partial Public Class Yd1p3K2
                     If preguntar Then
                         Dim ms As String = "Hay cambios en la grilla datos."
                         ms += vbNewLine + "Desea Guardarlos?"
-                        Dim mb As Object = New Object()
+                        Dim mb As Object = New frmMensaje()
                         mb.AgregarTitulo("ATENCION!")
                         mb.AgregarBoton("No")
                         mb.AgregarBoton("Si")
@@ -121,7 +121,7 @@ Partial Public Class Yd1p3K2
         ' ("Ventas ", "Lista", "", 1, 20, 3) gives "VentasLista1203".
         Dim llave As String = texto1 + texto2 + texto3 + valor1.ToString() + valor2.ToString() + valor3.ToString()
         llave = llave.Replace(" ", "")
-        Dim datos As Object = New Object()
+        Dim datos As Object = New dsVistas()
         Return datos.nObtieneValorLLaveForm(llave)
     End Function
 
@@ -132,7 +132,7 @@ Partial Public Class Yd1p3K2
     Private Function HayCambiosVista(ByVal idCabecera As Long, ByVal columnas As List(Of Object)) As Boolean
         Dim hayCambios As Boolean = False
 
-        Dim datos As Object = New Object()
+        Dim datos As Object = New dsVistas()
         Dim cuerpoGuardado As List(Of Object) = datos.nObtieneCuerpoVista(idCabecera)
 
         For Each columna In columnas
@@ -153,7 +153,7 @@ Partial Public Class Yd1p3K2
 
     Private Sub MuestraMenuVista(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim menuOpciones As New ContextMenuStrip
+        Dim menuOpciones As New x5MenuVista(AddressOf OpcionMenu_Click)
 
         menuOpciones.Items.Add("Mostrar/Ocultar Lista de Campos").Name = "btnSelectorCampos"
         menuOpciones.Items.Add("Guardar Vista").Name = "btnGuardarVista"
@@ -213,7 +213,7 @@ Partial Public Class Yd1p3K2
             Dim ms As String = "Desea Resetear la vista?."
             Dim btn As String = "No"
 
-            Dim mb As Object = New Object()
+            Dim mb As Object = New frmMensaje()
             mb.AgregarTitulo("ATENCION!")
             mb.AgregarBoton("No")
             mb.AgregarBoton("Si")
@@ -225,7 +225,7 @@ Partial Public Class Yd1p3K2
             If btn = "Si" Then
                 Dim cabecera As Object = New Object()
                 Dim cuerpo As Object = New Object()
-                Dim datos As Object = New Object()
+                Dim datos As Object = New dsVistas()
 
                 cabecera = b9E7Gxi()
 

@@ -1,7 +1,7 @@
 Partial Public Class Yd1p3K2
     Public Sub Bz6y4ZM()
 
-        Dim loader = New Object
+        Dim loader = New dsFormulario
         Dim dsControles As New DataSet
         Dim nPostAux As Integer
         Dim nPostPart As Integer
@@ -53,7 +53,7 @@ Partial Public Class Yd1p3K2
                     entro = True
                     Dim dReg = New Object
 
-                    Dim VarNombreForm As New Object
+                    Dim VarNombreForm As New dsFormulario
                     dReg = VarNombreForm.nGet(nFORMNro)
                     If enmpao.Text.Length = 0 Then
                         enmpao.Text = dReg.nomform
@@ -82,7 +82,7 @@ Partial Public Class Yd1p3K2
                         c3CNw1j(dr("posleft"), nPostAux, dr("orden"), dr("label"), "0", dr("campo"), iPage)
                     Case "TEXTB"
                         bRadGrupo = False
-                        Dim TextBox = New Object
+                        Dim TextBox = New DevExpress.XtraEditors.TextEdit
                         Dim iAlto As Integer
                         Try
                             ' A height that is zero or can't be converted leaves the control's own
@@ -94,7 +94,7 @@ Partial Public Class Yd1p3K2
 
                         If iAlto <> 0 Then
                             If TypeOf TextBox Is Object Then
-                                TextBox = New Object
+                                TextBox = New DevExpress.XtraEditors.TextEdit With {.Multiline = True}
                             End If
                             TextBox.Height = dr("posheight")
                         End If
@@ -160,7 +160,7 @@ Partial Public Class Yd1p3K2
                         Try
                             If dr("isreadonly") = 1 Then
                                 TextBox.Properties.ReadOnly = True
-                                r2G8Yqj(TextBox)
+                                PintaControl(TextBox)
                             End If
                         Catch ex As Exception
                             dr("isreadonly") = "0"
@@ -190,7 +190,7 @@ Partial Public Class Yd1p3K2
 
                     Case "CHECK"
                         bRadGrupo = False
-                        Dim Check = New Object
+                        Dim Check = New DevExpress.XtraEditors.CheckEdit
 
                         Check.TabIndex = dr("orden")
                         Check.Left = dr("posleft")
@@ -211,7 +211,7 @@ Partial Public Class Yd1p3K2
                         Try
                             If dr("isreadonly") = 1 Then
                                 Check.Properties.ReadOnly = True
-                                r2G8Yqj(Check)
+                                PintaControl(Check)
                             End If
                         Catch ex As Exception
                             dr("isreadonly") = "0"
@@ -231,7 +231,7 @@ Partial Public Class Yd1p3K2
                     Case "DATET"
                         bRadGrupo = False
 
-                        Dim DateTimePicker = New Object
+                        Dim DateTimePicker = New DevExpress.XtraEditors.DateEdit
 
                         DateTimePicker.TabIndex = dr("orden")
                         DateTimePicker.Left = dr("posleft")
@@ -253,7 +253,7 @@ Partial Public Class Yd1p3K2
                         Try
                             If dr("isreadonly") = 1 Then
                                 DateTimePicker.Properties.ReadOnly = True
-                                r2G8Yqj(DateTimePicker)
+                                PintaControl(DateTimePicker)
                             End If
                         Catch ex As Exception
                             dr("isreadonly") = "0"
@@ -272,7 +272,7 @@ Partial Public Class Yd1p3K2
 
                     Case "COMBO"
                         bRadGrupo = False
-                        Dim CheckGrilla = New Object
+                        Dim CheckGrilla = New DevExpress.XtraEditors.LookUpEdit
                         CheckGrilla.TabIndex = dr("orden")
                         CheckGrilla.Left = dr("posleft")
                         CheckGrilla.Top = nPostAux
@@ -301,7 +301,7 @@ Partial Public Class Yd1p3K2
                         Try
                             If dr("isreadonly") = 1 Then
                                 CheckGrilla.Properties.ReadOnly = True
-                                r2G8Yqj(CheckGrilla)
+                                PintaControl(CheckGrilla)
                             End If
                         Catch ex As Exception
                             dr("isreadonly") = "0"
@@ -330,7 +330,7 @@ Partial Public Class Yd1p3K2
 
                     Case "BUTON"
                         bRadGrupo = False
-                        Dim BotonClick = New Object
+                        Dim BotonClick = New DevExpress.XtraEditors.SimpleButton
 
                         BotonClick.TabIndex = dr("orden")
                         BotonClick.Left = dr("posleft")

@@ -12,7 +12,7 @@ Partial Public Class Yd1p3K2
 
         ' An empty caption adds no label at all.
         If (caption.Length > 0) Then
-            Dim lbl = New Object
+            Dim lbl = New DevExpress.XtraEditors.LabelControl
             lbl.Left = leftPos
             ' Top is shifted 4 below the given position, e.g. topPos "10" gives Top 14; topPos
             ' must convert with CDbl.
@@ -46,7 +46,7 @@ Partial Public Class Yd1p3K2
 
         ' Read-only editors go to r2G8Yqj and never get the focus colour.
         If editor.Properties.ReadOnly = True Then
-            r2G8Yqj(editor)
+            PintaControl(editor)
             Exit Sub
         End If
         editor.BackColor = MyGlobal.ColorFocus
@@ -68,7 +68,7 @@ Partial Public Class Yd1p3K2
         Dim editor As Object = sender
 
         If editor.Properties.ReadOnly = True Then
-            r2G8Yqj(editor)
+            PintaControl(editor)
             Exit Sub
         End If
         editor.BackColor = MyGlobal.ColorFocus

@@ -31,7 +31,7 @@ Partial Public Class Yd1p3K2
         ' keeps its current data source.
         If sender = "ctacon" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectCtasxProveedor(modulo)
             Dim DtT As DataTable = s.Tables(0)
             ' DtT is the same DataTable object as s.Tables(0), so whatever LlenarConRegVacio
@@ -44,7 +44,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "clieprov" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectCOMBOClieProv("", modulo)
             x.Properties.DataSource = s.Tables(0)
             x.Properties.DisplayMember = "Denominacion"
@@ -55,7 +55,7 @@ Partial Public Class Yd1p3K2
         If codigoCombo = "CLIEPROV-001" Then
             If sender = "combo01" Then
                 s = Nothing
-                ctrl = New Object
+                ctrl = New dsCombos
                 s = ctrl.nSelectCOMBOClieProv("", modulo)
                 x.Properties.DataSource = s.Tables(0)
                 x.Properties.DisplayMember = "Denominacion"
@@ -65,7 +65,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "perfiscal" Or sender = "perfiscal1" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectByDesc("PerFiscal", modulo)
             x.Properties.DataSource = s.Tables(0)
             x.Properties.DisplayMember = "PerFiscal"
@@ -74,7 +74,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "conceptoajtes" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectByTipo(modulo)
             Dim DtT As DataTable = s.Tables(0)
             LlenarConRegVacio(DtT)
@@ -85,7 +85,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "conceptoajinv" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectByTipo(modulo)
             Dim DtT As DataTable = s.Tables(0)
             LlenarConRegVacio(DtT)
@@ -96,7 +96,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "idimagen" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectImagen(modulo)
             Dim DtT As DataTable = s.Tables(0)
             LlenarConRegVacio(DtT)
@@ -107,7 +107,7 @@ Partial Public Class Yd1p3K2
 
         If sender = "ptovta" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectPtoVenta(modulo)
             Dim DtT As DataTable = s.Tables(0)
             LlenarConRegVacio(DtT)
@@ -121,7 +121,7 @@ Partial Public Class Yd1p3K2
         If sender = "idcab" Or sender = "idcab159" Then
             If modulo = "tarifacue" Then
                 s = Nothing
-                ctrl = New Object
+                ctrl = New dsCombos
                 ' Style 103 renders each date as dd/mm/yyyy, so every Fechas value is 21
                 ' characters: "dd/mm/yyyy-dd/mm/yyyy".
                 s = ctrl.nSelect("Id, convert(varchar(10), DesdeFecha, 103) + '-' + convert(varchar(10), HastaFecha, 103) as Fechas")
@@ -140,7 +140,7 @@ Partial Public Class Yd1p3K2
         End If
         If sender = "climatriz" Then
             s = Nothing
-            ctrl = New Object
+            ctrl = New dsCombos
             s = ctrl.nSelectCOMBOClieProv("", modulo)
             x.Properties.DataSource = s.Tables(0)
             x.Properties.DisplayMember = "Denominacion"
@@ -151,7 +151,7 @@ Partial Public Class Yd1p3K2
             ' "estado" is filled only for the "diagstcue" module.
             If modulo = "diagstcue" Then
                 s = Nothing
-                ctrl = New Object
+                ctrl = New dsCombos
                 s = ctrl.nSelectEntidades("", "vTbEstadoDiagST", "Codigo, Detalle", "", "")
                 Dim DtT As DataTable = s.Tables(0)
                 LlenarConRegVacio(DtT)
@@ -181,7 +181,7 @@ Partial Public Class Yd1p3K2
             End Try
         End Try
         If x.Properties.ReadOnly = True Then
-            Go2HomeFilter15(x)
+            PintaControl(x)
             Exit Sub
         Else
             x.BackColor = MyGlobal.ColorFocus

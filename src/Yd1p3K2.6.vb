@@ -100,7 +100,7 @@ Partial Public Class Yd1p3K2
                 Select Case oData("TipoControl")
                     Case "TEXTB"
                         If oData("isreq") = 1 Then
-                            With ubicaCampo(oData("campo"))
+                            With t6Z4Mkr(oData("campo"))
                                 ' Text fields are trimmed before the check, so a field holding
                                 ' only spaces counts as empty; combos are not trimmed.
                                 .Text = .Text.Trim
@@ -115,7 +115,7 @@ Partial Public Class Yd1p3K2
                     Case "RADIO"
                     Case "COMBO"
                         If oData("isreq") = 1 Then
-                            With ubicaCampo(oData("campo"))
+                            With t6Z4Mkr(oData("campo"))
                                 If (.Text.Length = 0 Or .EditValue.ToString.Length = 0) Then
                                     sMensajeERROR = "Falta Ingresar Datos Obligatorios!." : ValidaDatos = False : .Focus()
                                 End If
@@ -139,7 +139,7 @@ Partial Public Class Yd1p3K2
         ' A value of 2 tells the calling form that the edit was cancelled; ValidaDatos sets 1.
         nResponse = 2
         If eGLOEmpresa.CancelaFicha = True Then
-            Dim frm As Object = New Object
+            Dim frm As Object = New frmMensaje
             Dim cRet As String = "0"
             frm.AgregarTitulo("Elija una opción")
             frm.AgregarBoton("No")
@@ -159,7 +159,7 @@ Partial Public Class Yd1p3K2
 
     Public Overridable Sub AgregarRegistro(ByVal sender As Object, ByVal e As EventArgs)
 
-        LimpiarControles()
+        LimpiaControles()
         ' nRequest must be set before ConfiguraDataForm, because the title is chosen from it.
         nRequest = 1
         ConfiguraDataForm()
@@ -170,7 +170,7 @@ Partial Public Class Yd1p3K2
 
     Public Overridable Sub ModificarRegistro(ByVal sender As Object, ByVal e As EventArgs)
 
-        LimpiarControles()
+        LimpiaControles()
         nRequest = 2 'MODIFICAR REGISTRO
         ConfiguraDataForm()
         ConfiguraInicialesControles()
@@ -179,16 +179,16 @@ Partial Public Class Yd1p3K2
 
     Private Function CreaMensaje() As Object
 
-        Dim frm As Object = New Object
+        Dim frm As Object = New frmMensaje
         Return frm
 
     End Function
 
     Public Overridable Sub EliminarRegistro(ByVal sender As Object, ByVal e As EventArgs)
 
-        LimpiarControles()
+        LimpiaControles()
         nRequest = 3
-        Dim frm As Object = New Object
+        Dim frm As Object = New frmMensaje
         Dim cRet As String = "0"
 
         frm.AgregarTitulo("Elija una opción")
@@ -234,7 +234,7 @@ Partial Public Class Yd1p3K2
 
     Private Sub BorrarDatos()
 
-        Dim ogrid As Object
+        Dim ogrid As Object = GridView1
         ' Rows are gathered into an array before any is deleted, so every selected-row index is
         ' read while the selection is still intact.
         Dim aryfilas(0 To ogrid.SelectedRowsCount - 1) As DataRow

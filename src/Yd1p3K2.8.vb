@@ -256,7 +256,7 @@ Partial Public Class Yd1p3K2
     End Function
 
     Public Overridable Sub Hy1r2QT(sender As Object, e As EventArgs)
-        Dim dgInstrucciones As Object
+        Dim dgInstrucciones As Object = GridView1
         ' With no rows selected the upper bound is -1, which gives an empty array; m(0) then
         ' throws inside the Try below and the handler ends without opening anything.
         Dim m(CInt(dgInstrucciones.SelectedRowsCount - 1)) As DataRow
@@ -278,7 +278,7 @@ Partial Public Class Yd1p3K2
                 ' The entry also needs at least one data row in the first view of gDatos, besides
                 ' a selected row.
                 If gDatos.Views(0).RowCount > 0 Then
-                    Call w7T4Zte(Me, EventArgs.Empty)
+                    Call ModificarRegistro(Me, EventArgs.Empty)
                 End If
             End If
 

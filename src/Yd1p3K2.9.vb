@@ -1,12 +1,7 @@
 Partial Public Class Yd1p3K2
 
-    Dim nH As Integer
-
-    Shared nIniW As Integer
-    Shared nIniH As Integer
-
     Public Overridable Sub ShortCutsAbm_General(sender As Object, e As System.Windows.Forms.KeyEventArgs)
-        Dim gvDatos As Object
+        Dim gvDatos As Object = GridView1
         Dim dtRows(gvDatos.SelectedRowsCount - 1) As DataRow
         For i As Integer = 0 To gvDatos.SelectedRowsCount - 1
             dtRows(i) = gvDatos.GetDataRow(gvDatos.GetSelectedRows(i))
@@ -18,7 +13,7 @@ Partial Public Class Yd1p3K2
                 Select Case e.KeyCode
                     Case Keys.Insert
                         If bINSERTEditable = True Then
-                            Call Id2IdAlta(Me, EventArgs.Empty)
+                            Call AgregarRegistro(Me, EventArgs.Empty)
                         End If
                     Case Keys.Enter
                         If bUPDATEEditable = True Then
@@ -27,7 +22,7 @@ Partial Public Class Yd1p3K2
                                 ' the empty Catch turns the key into a no-op.
                                 If Not dtRows(0) Is Nothing Then
                                     If gDatos.Views(0).RowCount > 0 Then
-                                        Call Id2IdModifica(Me, EventArgs.Empty)
+                                        Call ModificarRegistro(Me, EventArgs.Empty)
                                     End If
                                 End If
                             Catch ex As Exception
@@ -39,7 +34,7 @@ Partial Public Class Yd1p3K2
                             Try
                                 If Not dtRows(0) Is Nothing Then
                                     If gDatos.Views(0).RowCount > 0 Then
-                                        Call Id2IdBaja(Me, EventArgs.Empty)
+                                        Call EliminarRegistro(Me, EventArgs.Empty)
                                     End If
                                 End If
                             Catch ex As Exception
@@ -64,7 +59,7 @@ Partial Public Class Yd1p3K2
                 Else
                     bAjustaGrilla = True
                 End If
-                Call AjustGridsAColumnas()
+                Call AjustarColumnasGrilla()
             ElseIf e.KeyCode = Keys.F7 Then
                 ' F7 passes the outer filter with any modifier, but only plain F7 clears the
                 ' filters.
@@ -99,7 +94,7 @@ Partial Public Class Yd1p3K2
         ' A visible page 2 or 3 means an add or edit sheet is open. Closing is cancelled until the
         ' user saves or cancels it.
         If xPage2.PageVisible = True Or xPage3.PageVisible = True Then
-            Dim vdlgMsg As Object = New Object
+            Dim vdlgMsg As Object = New frmMensaje
             vdlgMsg.AgregarTitulo("Atención")
             vdlgMsg.AgregarBoton("Continuar")
             Dim vctrOpcion As String = "Hay una FICHA ACTIVA (Alta/Modificacion)"
@@ -134,9 +129,9 @@ Partial Public Class Yd1p3K2
     Private Sub DesObjetizar(ByRef dtaLocal As DataTable)
         For iRow As Integer = 0 To dtaLocal.Rows.Count - 1
             Try
-                dtaLocal(iRow).Item(1) = dtaLocal(iRow).Item(1).ToString.Trim & "   (" & dtaLocal(iRow).Item(0).ToString & ")"
+                dtaLocal.Rows(iRow).Item(1) = dtaLocal.Rows(iRow).Item(1).ToString.Trim & "   (" & dtaLocal.Rows(iRow).Item(0).ToString & ")"
             Catch ex As Exception
-                dtaLocal(iRow).Item(2) = dtaLocal(iRow).Item(2).ToString.Trim & "   (" & dtaLocal(iRow).Item(0).ToString & "-" & dtaLocal(iRow).Item(1).ToString & ")"
+                dtaLocal.Rows(iRow).Item(2) = dtaLocal.Rows(iRow).Item(2).ToString.Trim & "   (" & dtaLocal.Rows(iRow).Item(0).ToString & "-" & dtaLocal.Rows(iRow).Item(1).ToString & ")"
             End Try
         Next
 
@@ -146,7 +141,7 @@ Partial Public Class Yd1p3K2
     ''' page 2 and one on page 3.
     ''' </summary>
     Private Sub MostrarFrames()
-        Dim NuevoFrame As New Object
+        Dim NuevoFrame As New DevExpress.XtraEditors.SimpleButton
         With NuevoFrame
             .Left = butAceptar.Left - 100
             .Top = butAceptar.Top
@@ -157,7 +152,7 @@ Partial Public Class Yd1p3K2
             .Anchor = butAceptar.Anchor
         End With
         xPage2.Controls.Add(NuevoFrame)
-        NuevoFrame = New Object
+        NuevoFrame = New DevExpress.XtraEditors.SimpleButton
         With NuevoFrame
             .Left = butAceptar.Left - 100
             .Top = butAceptar.Top
@@ -185,7 +180,7 @@ Partial Public Class Yd1p3K2
             Dim bEsVistaFicha As Boolean = False
             If bInicializaVistas = False Then
                 bInicializaVistas = True
-                nIdVistaForm = fxBuscaIdVistaForm(enmpao.Name, sFormNAME, "", Me.nFORMEmp, 0, 0)
+                nIdVistaForm = ObtieneValorLlaveForm(enmpao.Name, sFormNAME, "", Me.nFORMEmp, 0, 0)
                 Dim sCodigoVista As String = "0"
                 Dim loVistaFicha As New Object
                 Dim loVistaGrid As New Object
@@ -194,12 +189,12 @@ Partial Public Class Yd1p3K2
                 ' sCodigoVista is always "0" here, so loVistaFicha.Id alone decides whether a view
                 ' loads.
                 If sCodigoVista = "0" And loVistaFicha.Id <> 0 Then
-                    Call sbCargaVista(loVistaFicha.Id, bEsVistaFicha, loVistaFicha.IdForm)
+                    Call AplicaVistaGuardada(loVistaFicha.Id, bEsVistaFicha, loVistaFicha.IdForm)
                     ' bEsVistaFicha can only be True here if sbCargaVista set it. The same view is
                     ' then loaded again with it False.
                     If bEsVistaFicha = True Then
                         bEsVistaFicha = False
-                        Call sbCargaVista(loVistaFicha.Id, bEsVistaFicha, loVistaFicha.IdForm)
+                        Call AplicaVistaGuardada(loVistaFicha.Id, bEsVistaFicha, loVistaFicha.IdForm)
                     End If
                 End If
             End If

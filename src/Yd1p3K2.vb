@@ -67,28 +67,8 @@ Partial Public Class Yd1p3K2
     Protected bAdjuntos As Boolean = True
     Protected bFocusGrilla As Boolean = True
     Private cSkin As String = String.Empty
-    Private xPage2 As Object
-    Private xPage3 As Object
     Private enmpao As Object
-    Private gDatos As Object
-    Private UFunc As Object
-    Private ReadOnly MyGlobal As Object
-    Private ReadOnly butAceptar As Object
-    Private ReadOnly xTab01 As Object
-    Private ReadOnly xPage1 As Object
-    Private ReadOnly butEditar As Object
-    Private ReadOnly butBorrar As Object
-    Private ReadOnly butExportar As Object
-    Private ReadOnly butRefrescar As Object
-    Private ReadOnly butImprimir As Object
-    Private ReadOnly butAgregar As Object
-    Private ReadOnly lblTitulo As Object
-    Private ReadOnly butGrillaSeleccionable As Object
-    Private ReadOnly chkGlobalDual As Object
 
-    Public Property Funciones As Object
-    Public Property GridView1 As Object
-    Public Property DevExpress As Object
 
     Private Property xDT(What As Integer) As Object
         Get
@@ -159,7 +139,7 @@ Partial Public Class Yd1p3K2
 
 
             If e.KeyValue = Keys.Escape And (xPage2.PageVisible = True Or xPage3.PageVisible = True) Then
-                Rp2a1B0(Me, EventArgs.Empty)
+                CancelarRegistro(Me, EventArgs.Empty)
             End If
 
 
@@ -186,7 +166,7 @@ Partial Public Class Yd1p3K2
     End Sub
     Public Overridable Sub Formulario_Load(sender As Object, e As EventArgs)
 
-        Dim xTTRESS = New Object
+        Dim xTTRESS = New Globalization.CultureInfo("es-AR")
 
         Threading.Thread.CurrentThread.CurrentCulture = xTTRESS
         xTab01.TabStop = False
@@ -221,16 +201,16 @@ Partial Public Class Yd1p3K2
 
 
         Dim PicAdjunto
-        PicAdjunto = Nothing
+        PicAdjunto = Me.PicAdjunto
         PicAdjunto.Visible = bAdjuntos
 
         If bPage3 Then
-            i9QEc01()
+            MostrarFrames()
         End If
 
 
         Dim xClass
-        xClass = New Object
+        xClass = New cEmpresa
         eGLOEmpresa = xClass.nGet(1)
 
         ' The grid loads with empty filter arguments.

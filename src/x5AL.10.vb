@@ -8,7 +8,7 @@ Partial Public Class x5AL
     Private Sub ToolBarButton1_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -21,7 +21,7 @@ Partial Public Class x5AL
 
         Dim eUsuario As New Object
         Dim eReteConn As New Object
-        Dim _eClsSql As New Object
+        Dim _eClsSql As New cEntornos
 
         Dim nRow = 0
         Dim nAux = "0"
@@ -34,7 +34,7 @@ Partial Public Class x5AL
             If nRow > 1 Then
 
                 eUsuario = _eClsSql.nGetByIdSeleccionado(MyGlobal.MachineNAME)
-                Dim eCnLogin = New Object
+                Dim eCnLogin = New eCnLogin
                 If eCnLogin.bAcceso = True Then
                     eCnLogin.ShowDialog()
                     Try
@@ -65,7 +65,7 @@ Partial Public Class x5AL
         Dim sSoucre1 = ""
         Dim miConfig = ""
         Dim FSQL = ""
-        Dim eConex
+        Dim eConex As New System.Configuration.ExeConfigurationFileMap
         ' The config path follows the working directory, not the executable's folder.
         Dim nCuit = Directory.GetCurrentDirectory().ToString
         eConex.ExeConfigFilename = nCuit & "\Datos.dll.config"
@@ -74,20 +74,21 @@ Partial Public Class x5AL
         ' The first run on a machine seeds its own file from the shared one, keeping only the
         ' first five fields.
         If File.Exists(FFConfigFilename) = False Then
-            Dim eConfig
+            Dim eConfig = System.Configuration.ConfigurationManager.OpenMappedExeConfiguration(eConex, System.Configuration.ConfigurationUserLevel.None)
             Dim eFile = eConfig.AppSettings
             sSoucre1 = eFile.Settings.Item("MySetBase").Value
             sSoucre1 = UFunc.UFunciones.Desencriptar(sSoucre1)
             Dim sCarp As String() = sSoucre1.Split(New Char() {"|"c})
             miConfig = UFunc.UFunciones.Encriptar(sCarp(0) & "|" & sCarp(1) & "|" & sCarp(2) & "|" & sCarp(3) & "|" & sCarp(4))
             eConex.ExeConfigFilename = FFConfigFilename
-            Dim eConfig1
+            Dim eConfig1 = System.Configuration.ConfigurationManager.OpenMappedExeConfiguration(eConex, System.Configuration.ConfigurationUserLevel.None)
             Dim eFile1 = eConfig1.AppSettings
             eFile1.Settings.Add("MySetBase", miConfig)
+            eConfig1.Save()
         End If
 
         eConex.ExeConfigFilename = FFConfigFilename
-        Dim eConfig2
+        Dim eConfig2 = System.Configuration.ConfigurationManager.OpenMappedExeConfiguration(eConex, System.Configuration.ConfigurationUserLevel.None)
         Dim eFile2 = eConfig2.AppSettings
         Try
             sSoucre1 = eFile2.Settings.Item("MySetBase").Value
@@ -102,13 +103,14 @@ Partial Public Class x5AL
 
             miConfig = UFunc.UFunciones.Encriptar(sCarp(0) & "|" & sCarp(1) & "|" & sCarp(2) & "|" & sCarp(3) & "|" & sCarp(4))
             eFile2.Settings.Item("MySetBase").Value = miConfig
+            eConfig2.Save()
 
             ' Reconnecting must follow the rewrite so it reads the new databases.
-            Dim nLeeCambioConexion = New Object
+            Dim nLeeCambioConexion = New LANNOVIA_CONEX
             nLeeCambioConexion.nLeeCambioConexion()
             Leer_CONEXIONES()
             _eClsSql_Open()
-            Version(MyGlobal.Version)
+            i6ZB(MyGlobal.Version)
         Catch ex As Exception
 
         End Try
@@ -118,7 +120,7 @@ Partial Public Class x5AL
     Private Sub tEspecies_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -128,7 +130,7 @@ Partial Public Class x5AL
     Private Sub tClientes_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -136,7 +138,7 @@ Partial Public Class x5AL
     Private Sub btProductos_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -144,7 +146,7 @@ Partial Public Class x5AL
     Private Sub btArticulos_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -152,7 +154,7 @@ Partial Public Class x5AL
     Private Sub btProveedores_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim bd As New Object
-        MostrarFormulario(bd, bd.bAcceso)
+        OpenChildForm(bd, bd.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub

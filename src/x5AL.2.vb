@@ -65,11 +65,4 @@ Partial Public Class x5AL
             End If
         End If
     End Sub
-    Private ReadOnly lblMainUsuario As Object
-    Private ReadOnly lblMainFecha As Object
-    Private ReadOnly lblResolution As Object
-    Private ReadOnly lblMainEmpresa As Object
-    Private ReadOnly butConsTesoSCli As Object
-    Private ReadOnly butAcceConsSCli As Object
-    Private ReadOnly butTranTesoAj2N As Object
 End Class

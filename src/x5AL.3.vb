@@ -19,8 +19,8 @@ Partial Public Class x5AL
             MyRibbon.Visible = False
             MyRibbon.Enabled = False
 
-            x5PX()
-            j8SJ()
+            VerificaConexion()
+            Ex08()
 
             MyRibbon.Pages.Clear()
             MyRibbon.Pages.Add(pagAcce)
@@ -29,7 +29,7 @@ Partial Public Class x5AL
             MyRibbon.Pages.Add(pagSali)
 
             '------------------------------------------------------------------------
-            Dim objRibMaster As New Object
+            Dim objRibMaster As New cRibAddOns
             Dim blnOk As Boolean = False
             Dim objRibServTec As Object
             ' blnOk comes back by reference, and the page is added only when it returns True.
@@ -46,7 +46,7 @@ Partial Public Class x5AL
             '------------------------------------------------------------------------
             '------------------------------------------------------------------------
 
-            objRibMaster = New Object
+            objRibMaster = New cRibAddOns
             ' A new object is passed for each add-on, so the page already added to the ribbon is
             ' not handed back and changed.
             objRibServTec = New Object
@@ -63,7 +63,7 @@ Partial Public Class x5AL
 
             '------------------------------------------------------------------------
 
-            objRibMaster = New Object
+            objRibMaster = New cRibAddOns
             objRibServTec = New Object
             blnOk = False
             Call objRibMaster.ObtieneRibWebMayorista(blnOk, objRibServTec, Me)
@@ -79,7 +79,7 @@ Partial Public Class x5AL
             '------------------------------------------------------------------------
             '------------------------------------------------------------------------
 
-            objRibMaster = New Object
+            objRibMaster = New cRibAddOns
             objRibServTec = New Object
             blnOk = False
             Call objRibMaster.ObtieneRibSalesForce(blnOk, objRibServTec, Me)
@@ -99,7 +99,7 @@ Partial Public Class x5AL
             ' This is provisional. The result of the date check overwrites it further down.
             MyGlobal.Licencia = True
 
-            Dim objEncriptacion As Object = New Object
+            Dim objEncriptacion As Object = New cParamCripto
             Dim objXX As Object = New Object
             objXX = New Object
 
@@ -112,7 +112,7 @@ Partial Public Class x5AL
 
             MyGlobal.Version = CInt(strVersion)
             '------------------------------------------------------------------------
-            Dim objUpgrade As New Object
+            Dim objUpgrade As New cServidor
             Dim dtFecha As Date = objUpgrade.nObTieneFechaCAB
 
             MyGlobal.FechaTrabajo = Date.Now.ToShortDateString
@@ -176,15 +176,15 @@ Partial Public Class x5AL
             '------------------------------------------------------------------------
             If Ingreso Then
 
-                Dim frmX As New Object
+                Dim frmX As New frmLogin
                 frmX.Owner = Me
                 frmX.Focus()
                 frmX.ShowDialog()
 
                 If frmX.nLogin = True Then
                     MyGlobal.EmpresaUNI = 1 '' Por Default la empresa...!
-                    Call e1KF()
-                    Call Fn17()
+                    Call CargaDatosPrincipal()
+                    Call nSetAccesoXususRibbonRib()
                 Else
                     Ingreso = False
                 End If
@@ -200,34 +200,34 @@ Partial Public Class x5AL
                 Me.Close()
             End If
             Dim objParametros2 As New Object
-            Dim objParam2 As New Object
+            Dim objParam2 As New x5CW
 
 
             '----------------------------------------------------------
             objParametros2 = objParam2.nGet(1)
             ' Numbering is generated only while the stored value is below 54.
             If objParametros2.Valor < 54 Then
-                Dim objXparam As New Object
+                Dim objXparam As New x5CQ
                 objXparam.nGeneraNumeradores(999, 19)
             End If
             '----------------------------------------------------------
-            Dim ObjXnum2 As New Object
+            Dim ObjXnum2 As New x5CQ
             ObjXnum2.nGeneraRecargoCuotaCero()
             Dim objParamX As New Object
             objParamX = Funciones.GetParam(17, MyGlobal.UserConnected)
             ' Exchange rates for today are generated only when V01 is "1".
             If objParamX.V01 = "1" Then
-                Dim objCotizaciones As New Object
+                Dim objCotizaciones As New cCotizaciones
                 Call objCotizaciones.nGeneraCotizacion(Now.ToShortDateString)
             End If
-            Dim objpp1 As New Object
-            Dim objXx1 As New Object
+            Dim objpp1 As New cPeriodo
+            Dim objXx1 As New cPeriodo
             objpp1.Anio = Now.Year
             objpp1.Mes = Now.Month
             v = objXx1.nAlt(objpp1, 999, 0)
             KeyPreview = True
             '----------------------------------------------------------
-            Call t1YS()
+            Call i6ZB(MyGlobal.Version)
             Call t3P1()
 
         Else
@@ -235,13 +235,13 @@ Partial Public Class x5AL
         End If
 
         Dim objPuff As New Object
-        Dim objPuffCux As New Object
+        Dim objPuffCux As New cEmpresa
         Dim objEmpresa As New Object
         Dim MyPuffCUX As String
 
-        Dim objEmpresaCux As New Object
-        Dim objEntorno As New Object
-        Dim objEntornoCux As New Object
+        Dim objEmpresaCux As New cEmpresa
+        Dim objEntorno As New cEntorno
+        Dim objEntornoCux As New cEntornos
 
 
         objPuff = objPuffCux.nGet(1)
@@ -263,10 +263,10 @@ Partial Public Class x5AL
 
         Call objEntornoCux.nGeneraEntradasEntornoMultiCUIT
 
-        Call Yf12Nq()
+        Call RegistrarOpcionesMenu()
 
         Dim objParam35 As New Object
-        Dim objParamCux As New Object
+        Dim objParamCux As New x5AO
 
         objParam35 = objParamCux.nGetParam(35)
 
@@ -282,19 +282,19 @@ Partial Public Class x5AL
         End If
         '------------------------------------------------------------------------
         If Ingreso = True And bLicenciaINACTIVA = False Then
-            Dim frmX As New Object
+            Dim frmX As New fAvisoInicio
             Call frmX.ControlCodBarAPI
-            Dim fFrmX As New Object
+            Dim fFrmX As New fAvisoInicio
             Call fFrmX.ShowDialog
             Call fFrmX.Dispose
             fFrmX = Nothing
         End If
 
         '------------------------------------------------------------------------
-        Dim objBanco As New Object
+        Dim objBanco As New cBancos
         v = objBanco.nControlTRFBanco_Disponibles()
 
-        Dim objCosteo As New Object
+        Dim objCosteo As New cCosteo
         v = objCosteo.nActualizaMestroCosteo()
 
         ' Only the costing result is reported, because each earlier call overwrote v. Any value

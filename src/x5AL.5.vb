@@ -16,19 +16,19 @@ Partial Public Class x5AL
         Dim frm As New fat0421
         ' The access flag is read from the newly built screen itself and passed on with it, so the
         ' check uses that screen's own bAcceso.
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0518
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentacv_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0417
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentaControlNew_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -50,67 +50,67 @@ Partial Public Class x5AL
         ElseIf formData.formref = 1 Then
             frm = New Object
         End If
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butColoc_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fac1201
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butColocPrecio_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Prs06191
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butPrecioPreferencial_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Prs06111
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butNOtaCre_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0716
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butPedido_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New pvt1418
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butSuspension_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0410
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butModifica_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0719
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butAnulacion_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0924
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butCondVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New med03151
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butConsulta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New med7920c
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentaCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -127,25 +127,25 @@ Partial Public Class x5AL
         ElseIf formData.formref = 1 Then
             frm = New Object
         End If
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butListEspCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New x5GA
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butTranVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0721
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butTransCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0721_C
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butMedAuto_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -153,14 +153,14 @@ Partial Public Class x5AL
         ' t5BF runs before the screen is constructed. Keep this order wherever the call appears.
         t5BF()
         Dim frm As New LibComUsers
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butMedAutoCobros_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New cfm01131
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butTranVentPedi_Click(ByVal sender As Object, ByVal e As Object)
@@ -191,7 +191,7 @@ Partial Public Class x5AL
                     tipoPedido = 0
             End Select
             Dim frm As New Object
-            t1PJ(frm, CBool(frm.bAcceso))
+            OpenChildForm(frm, CBool(frm.bAcceso))
         Else
             ' The refusal replaces opening the screen. No order screen is built on this path.
             MessageBox.Show("No se permite generar PEDIDOS en circuito de facturacion sin entrega de mercaderias.", "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -206,7 +206,7 @@ Partial Public Class x5AL
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New ComPrecosProd7
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butFarmaLotes_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -223,52 +223,52 @@ Partial Public Class x5AL
         ElseIf formData.formref = 1 Then
             frm = New Object
         End If
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem26_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem27_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem28_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub butPNC_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New vxYO
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem30_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem31_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem32_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem33_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -285,42 +285,42 @@ Partial Public Class x5AL
         ElseIf formData.formref = 1 Then
             frm = New Object
         End If
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem34_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem35_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem36_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem37_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem38_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         t5BF()
         Dim frm As New Object
-        t1PJ(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
 End Class

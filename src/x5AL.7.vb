@@ -9,14 +9,14 @@ Partial Public Class x5AL
         Dim bActualizoOk As Boolean = False
         Dim sMSGError As String = "0"
         Dim dRParam As Object = New Object
-        Dim dRParamWCon As Object = New Object
+        Dim dRParamWCon As Object = New cParamCripto
 
         dRParam = dRParamWCon.nGet(UFunc.UFunciones.Encriptar(CStr(25)))
         Dim sAux As String = UFunc.UFunciones.Desencriptar(dRParam.glytdfq)
         dRParam = dRParamWCon.nGet(UFunc.UFunciones.Encriptar(CStr(39)))
         Dim sToken As String = UFunc.UFunciones.Desencriptar(dRParam.oifgvbwt)
         Dim sKeySRV As String = ""
-        Dim wsLicencias As Object
+        Dim wsLicencias As Object = New LicenciasStandIn.ServicioLicencias
         Dim dFilaSRV As Object = New Object
         Try
             dFilaSRV = wsLicencias.ObtenerLicencia(sToken)
@@ -47,7 +47,7 @@ Partial Public Class x5AL
                 dRParamWCon.nMod(dRParam, 999, 0)
 
                 dR = New Object
-                dRWCon = New Object
+                dRWCon = New cEmpresa
                 dR = dRWCon.nGet(1)
                 ' Company data is written only when record 1 has a nonzero NroEmpresa; otherwise
                 ' bActualizoOk stays False and no success message is shown.
@@ -67,7 +67,7 @@ Partial Public Class x5AL
                     sMSGError = dRWCon.nMod(dR, 999, 0)
 
                     If sMSGError = "0" Then
-                        Dim daAs As Object = New Object
+                        Dim daAs As Object = New cServiciosWeb
                         Dim sDesc As String = ""
 
                         sMSGError = daAs.nActualizaCUITWS(dR.NroCUIT, sDesc)
@@ -75,8 +75,8 @@ Partial Public Class x5AL
                         ' was saved with result "0".
                         bActualizoOk = dFilaSRV.uyfbfdrs7ccgf
 
-                        Dim dRAud As Object = New Object
-                        Dim dRAudWCon As Object = New Object
+                        Dim dRAud As Object = New cAuditEmpresa
+                        Dim dRAudWCon As Object = New cAuditEmpresa
                         dRAud.EmpOperatoria = dR.EmpOperatoria
                         dRAud.Denominacion = dR.Denominacion
                         dRAud.NroCUIT = dR.NroCUIT
@@ -85,7 +85,7 @@ Partial Public Class x5AL
                         sMSGError = dRAudWCon.nAlt(dRAud, 999, 0)
                         sMSGError = dRAudWCon.nMod(dRAud, 999, 0)
 
-                        Dim dRLogWCon As Object = New Object
+                        Dim dRLogWCon As Object = New cLogSesion
                         sMSGError = dRLogWCon.nBajaxNullMachineName()
 
                     Else

@@ -9,9 +9,9 @@ Partial Public Class x5AL
     Private Sub t3P1()
         Dim cRta As String = "0"
         Dim o1 As Object = New Object
-        Dim o As Object = New Object
+        Dim o As Object = New cEmpresa
         Dim o2 As Object = New Object
-        Dim o3 As Object = New Object
+        Dim o3 As Object = New x5CS
         o1 = o.nGet(1)
         ' A company number of 0 skips the company defaults, but the tax records below are still
         ' processed.
@@ -44,7 +44,7 @@ Partial Public Class x5AL
         End If
 
         Dim Dim2 As Object = New Object
-        Dim Dim1 As Object = New Object
+        Dim Dim1 As Object = New x5AO
 
         ' Covers four records, 3, 4, 5 and 6. Records with CodAFIP = 0 keep their accounts
         ' untouched.
@@ -76,83 +76,83 @@ Partial Public Class x5AL
         ' The wait cursor covers opening the window and is set back once the call returns.
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
 
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub g9SB(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub f4SE(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub j1CS(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Ei9z(ByVal sender As Object, ByVal e As Object)
 
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Sb9s(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub g0GA(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Ys89(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Ga43(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Gc5m(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Lc7s(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Mm9x(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Call t5BF()
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub e9RM(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Call t5BF()
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub s2MA(ByVal sender As Object, ByVal e As Object)
@@ -168,7 +168,7 @@ Partial Public Class x5AL
                 If oRte.Codigo.Trim.Length > 0 Then
                     Me.Cursor = Cursors.WaitCursor
                     Dim f As Object = New Object
-                    Call t1PJ(f, f.bAcceso)
+                    Call OpenChildForm(f, f.bAcceso)
                     Me.Cursor = Cursors.Default
                 End If
             Catch ex As Exception
@@ -196,56 +196,56 @@ Partial Public Class x5AL
     Private Sub f5BL(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub p4AL(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub k0F9(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub t3JW(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Mg79(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub g1P2(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub q3R2(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub Bc95(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub g6DH(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Call t5BF()
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -253,7 +253,7 @@ Partial Public Class x5AL
         Me.Cursor = Cursors.WaitCursor
         Call t5BF()
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -275,7 +275,7 @@ Partial Public Class x5AL
         Me.Cursor = Cursors.WaitCursor
         Call t5BF()
         Dim f As Object = New Object
-        Call t1PJ(f, f.bAcceso)
+        Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 End Class

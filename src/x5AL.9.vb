@@ -14,7 +14,7 @@ Partial Public Class x5AL
         ' since startup is used when this form opens.
         t5BF() ' Lee parámetros
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -23,56 +23,56 @@ Partial Public Class x5AL
         ' Reloaded before opening for the same reason as in w5N6.
         t5BF() ' Lee parámetros
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Jy42(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub d3G5(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub n9M2(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Zg53(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub m4RZ(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub k8GD(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub i5Q3(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -101,28 +101,28 @@ Partial Public Class x5AL
     Private Sub Ry9j(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub w3KZ(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Fr12(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub y4CE(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -144,7 +144,7 @@ Partial Public Class x5AL
         End If
         ' The access flag is read from the form object and passed along with it, so the check is
         ' made before the form is shown.
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
 
         Me.Cursor = Cursors.Default
 
@@ -153,77 +153,77 @@ Partial Public Class x5AL
     Private Sub Ec80(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub m2S7Fn(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Rs41Sx(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub w1GZz6(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Na3d5S(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub f2PWx9(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub w5R6Dk(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub f0W4Eb(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Mr10Ji(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Na06Wr(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub n5QWo0(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -252,6 +252,7 @@ Partial Public Class x5AL
             For Each oGroup In oPage.Groups
                 For Each oLink In oGroup.ItemLinks
                     oItem = oLink.Item
+                    If oItem.Name.StartsWith(cNombre) Then AddHandler CType(oItem, BarItem).ItemClick, AddressOf n5QMm7
                 Next
                 If oGroup.Name = cGruSTDiagnosticos Then
                     oGroup.Visible = bVisible
@@ -275,7 +276,7 @@ Partial Public Class x5AL
 
             ' ButSTBienes goes through the same access check as the menu entries.
             Dim d1Forma As Object = New Object()
-            t1PJ(d1Forma, d1Forma.bAcceso)
+            OpenChildForm(d1Forma, d1Forma.bAcceso)
 
         End If
 
@@ -286,28 +287,28 @@ Partial Public Class x5AL
     Private Sub t5W9Kj(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub g0HMt7(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub p3F9Dc(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub p3G6Zg(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -319,28 +320,28 @@ Partial Public Class x5AL
     Private Sub Bi08Eq()
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Rg3n0F(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub Nj8o7W(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 
     Private Sub z8ZTf4(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         Dim d1Forma As Object = New Object()
-        t1PJ(d1Forma, d1Forma.bAcceso)
+        OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
 End Class

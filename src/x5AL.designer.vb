@@ -144,7 +144,7 @@ Partial Class x5AL
                 ribMaesInve.ItemLinks.Add(butConfInveSCa6)
             End If
 
-            a3CT(edicion)
+            GenerarDatosIniciales(edicion)
 
             If MyGlobal.Licencia = False Then
                 Me.Text = Me.Text & " - Producto con Licencia VENCIDA !!!"

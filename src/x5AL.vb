@@ -53,14 +53,10 @@ Partial Public Class x5AL
     Dim butMaesVentCCT3
     Dim butMenuTranPEDI, butTranCompFGas, butAcceMaesPrES, butMaesInvePrOUT, butTranFinaAsEr, butTranVentPedi2, butTranVentPedi3, butTranVentPrep, butMenuTranVent As Object
 
-    Private ReadOnly UFunc As Object,
+    Private _
     lblMainUsuario As Object, lblMainFecha As Object, lblResolution As Object,
     lblMainEmpresa As Object, butConsTesoSCli As Object, butAcceConsSCli As Object, butTranTesoAj2N As Object, pagAcce As Object, pagConf As Object, pagProc As Object, lblMainVersion As Object, ribConfFina As Object, ribConfComp As Object, butConfGeneSucu As Object, butConfTesoCaja As Object, butConfInveCoAj As Object, butConfTesoCoAj As Object, butParaPara As Object, butConfGeneFEWS As Object, ribConfTeso As Object, butMaesInveProd As Object, butMaesInveDepo As Object, butMaesInveBarr As Object, butMaesInveImPR As Object, butImpClientes As Object, ribTranFina As Object, ribTranComp As Object, ribTranInve As Object, ribTranTeso As Object, butTranInveAjuE As Object, butTranInveTran As Object, butTranTesoReci As Object, butTranTesoDepo As Object, butConsInveStoc As Object, butConsTesoPCaj As Object, butConsTesoDisp As Object, butConfInveSCa1 As Object, butConfInveSCa2 As Object, butConfInveSCa3 As Object, butConfInveSCa4 As Object, butConfInveSCa5 As Object, butConfInveSCa6 As Object, butTranVentNCr1 As Object, butConsMercPend As Object, butConsMercPFac As Object, butConsMercRFac As Object, butMaesInvePrES As Object, butAcceMaesPrOUT As Object, butMaesFinaPCon As Object, butMaesFinaPFis As Object, butTranFinaAsie As Object, butConfInveTrf1 As Object, butSalir As Object, butTranVentAPos As Object, butTranVentANeg As Object
 
-    Public Property Funciones As Object
-    Public Property MyGlobal As Object
-    Public Property DevExpress As Object
-    Public Property BarItemVisibility As Object
 
     ''' <summary>
     ''' Tests the saved connections, applies an optional command-line alias and loads the skin only
@@ -68,12 +64,12 @@ Partial Public Class x5AL
     ''' </summary>
     Public Sub VerificaConexion()
 
-        Dim xPARTab As New Object, xPARTabMig As New Object, bConexOk As Boolean = False, cConexPro As String = "", cConexMig As String = "", cResult As String
+        Dim xPARTab As New Object, xPARTabMig As New LANNOVIA_CONEX, bConexOk As Boolean = False, cConexPro As String = "", cConexMig As String = "", cResult As String
 
         cConexPro = UFunc.UFunciones.LeeXML("cadena") : If String.IsNullOrEmpty(cConexPro) Then
             cConexPro = UFunc.UFunciones.Encriptar(".\SQLExpress|sa|<password>|UltraNET|UltraNET")
 
-            Dim xFrmX7 As New Object
+            Dim xFrmX7 As New frmConexion
             xFrmX7.ShowDialog() : xFrmX7.Dispose() : xFrmX7 = Nothing
         Else
             ' A result of "0" means the connection test passed. Both the main and the "cadenamig"
@@ -89,7 +85,7 @@ Partial Public Class x5AL
 
         ' Element 0 is the program path, so the alias is looked up in element 1.
         Dim aArgum As String() = Environment.GetCommandLineArgs()
-        Dim xGlobl As New Object, xFunct As New Object, cAliaPgm As String = ""
+        Dim xGlobl As New Object, xFunct As New cAlias, cAliaPgm As String = ""
 
         Try
             ' With no argument, element 1 does not exist and the exception leaves the alias empty.

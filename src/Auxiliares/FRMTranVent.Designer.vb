@@ -1,19 +1,12 @@
 Imports d3E5Yc
-Namespace Global.Auxiliares
-Partial Class FRMTranVent
+Partial Class x5AL
     Inherits System.Windows.Forms.Form
 
-    Private MyRibbon As Object
-    Private butTranVentPedi As Object
-    Private butTranVentPedi2 As Object
-    Private butTranVentPedi3 As Object
-    Private ReadOnly butTranVentAPos As Object
-    Private ReadOnly butTranVentANeg As Object
 
     Private Sub RegistrarOpcionesMenu()
         Dim objCad = "0"
-        Dim objItem As New Object
-        Dim objParams As New Object
+        Dim objItem As New cOpcionesMenu
+        Dim objParams As New cAccesosRibbon
 
         For Each objPage In MyRibbon.Pages
             For Each objGroup In objPage.Groups
@@ -21,7 +14,7 @@ Partial Class FRMTranVent
                     'Creamos un nuevo objeto donde se almacenan 
                     'los parametros del texto, id, activo, visible, ...
                     Dim objCurrItem = objLink.Item
-                    objItem = New Object
+                    objItem = New cOpcionesMenu
                     objItem.Name = objCurrItem.Name
                     'Comprobamos si el menú está anulado
                     'En caso de estar anulado lo desactivamos
@@ -36,31 +29,31 @@ Partial Class FRMTranVent
             Next
         Next
 
-        objItem = New Object
+        objItem = New cOpcionesMenu
         objItem.Name = "butTranVentAPos"
         objItem.Enable = True
         objItem.IdForm = 20007
         objCad = objParams.nAlt(objItem, 999, 0)
 
-        objItem = New Object
+        objItem = New cOpcionesMenu
         objItem.Name = "butTranVentANeg"
         objItem.Enable = True
         objItem.IdForm = 20008
         objCad = objParams.nAlt(objItem, 999, 0)
 
-        objItem = New Object
+        objItem = New cOpcionesMenu
         objItem.Name = "butTranVentPedi"
         objItem.Enable = True
         objItem.IdForm = 20002
         objCad = objParams.nAlt(objItem, 999, 0)
 
-        objItem = New Object
+        objItem = New cOpcionesMenu
         objItem.Name = "butTranVentPedi2"
         objItem.Enable = True
         objItem.IdForm = 20002
         objCad = objParams.nAlt(objItem, 999, 0)
 
-        objItem = New Object
+        objItem = New cOpcionesMenu
         objItem.Name = "butTranVentPedi3"
         objItem.Enable = True
         objItem.IdForm = 20002
@@ -68,4 +61,3 @@ Partial Class FRMTranVent
     End Sub
 
 End Class
-End Namespace

@@ -1,0 +1,93 @@
+CREATE TABLE FormControles (IdForm INTEGER NOT NULL, Nivel INTEGER NOT NULL DEFAULT 0, TipoControl TEXT NOT NULL, campo TEXT NOT NULL DEFAULT '', label TEXT NOT NULL DEFAULT '', orden INTEGER NOT NULL DEFAULT 0, posleft INTEGER NOT NULL DEFAULT 0, postop INTEGER NOT NULL DEFAULT 0, poswidth INTEGER NOT NULL DEFAULT 100, posheight INTEGER NOT NULL DEFAULT 0, posmaxlen INTEGER NOT NULL DEFAULT 0, ismascara TEXT NOT NULL DEFAULT '', posalig TEXT NOT NULL DEFAULT 'I', isreq INTEGER NOT NULL DEFAULT 0, isreadonly INTEGER NOT NULL DEFAULT 0, isclave INTEGER NOT NULL DEFAULT 0, radvalor INTEGER NOT NULL DEFAULT 0, leftlabel INTEGER NOT NULL DEFAULT 10, page INTEGER NOT NULL DEFAULT 2, ev_pre INTEGER NOT NULL DEFAULT 0, ev_post INTEGER NOT NULL DEFAULT 0);
+CREATE TABLE FormGrillas (IdForm INTEGER NOT NULL, Nivel INTEGER NOT NULL DEFAULT 0, Consulta TEXT NOT NULL, Tabla TEXT NOT NULL DEFAULT '', PRIMARY KEY (IdForm, Nivel));
+CREATE TABLE VistasLlave (Id INTEGER PRIMARY KEY AUTOINCREMENT, Llave TEXT NOT NULL UNIQUE);
+CREATE TABLE VistasCab (Id INTEGER PRIMARY KEY AUTOINCREMENT, IdForm INTEGER NOT NULL, Usuario INTEGER NOT NULL);
+CREATE TABLE VistasCue (IdCab INTEGER NOT NULL, Columna TEXT NOT NULL, Orden INTEGER NOT NULL DEFAULT 0, OrdenInicial INTEGER NOT NULL DEFAULT 0, Visible INTEGER NOT NULL DEFAULT 1, PRIMARY KEY (IdCab, Columna));
+INSERT INTO Formularios (Id, Clase, NomForm, formref, NroCue, Opcion) VALUES (501,'med03151','Condiciones de Venta',0,0,'butCondVenta'),(502,'ltpag','Tipos de Pago',0,0,'MenuLtpag');
+INSERT INTO Accesos (Usuario, IdForm, cName, Permiso) VALUES (2,501,'',1),(2,502,'',0);
+INSERT INTO FormControles (IdForm, TipoControl, campo, label, orden, posleft, postop, poswidth, posheight, posmaxlen, ismascara, posalig, isreq, isclave, page) VALUES
+ (501,'LABEL','lblCondVenta','Condición de venta',0,10,10,0,0,0,'','I',0,0,2),
+ (501,'TEXTB','Codigo','Código',1,120,40,80,0,6,'NUMn0','D',1,1,2),
+ (501,'TEXTB','Descripcion','Descripción',2,120,40,300,0,50,'','I',1,0,2),
+ (501,'TEXTB','Dias','Días',3,120,40,80,0,4,'NUMn0','D',0,0,2),
+ (501,'CHECK','Contado','Contado',4,120,40,0,0,0,'','I',0,0,2),
+ (501,'DATET','FechaAlta','Fecha Alta',5,120,40,0,0,0,'','I',0,0,2),
+ (501,'TEXTB','Observaciones','Observaciones',6,120,20,400,60,200,'','I',0,0,3),
+ (502,'TEXTB','Codigo','Código',1,120,20,60,0,3,'','I',1,1,2),
+ (502,'TEXTB','Descripcion','Descripción',2,120,20,300,0,40,'','I',1,0,2),
+ (502,'CHECK','Activo','Activo',3,120,20,0,0,0,'','I',0,0,2);
+INSERT INTO FormGrillas (IdForm, Nivel, Consulta, Tabla) VALUES
+ (501,0,'SELECT Codigo, Descripcion, Dias, Contado, FechaAlta, Observaciones FROM CondVenta ORDER BY Codigo','CondVenta'),
+ (502,0,'SELECT Codigo, Descripcion, Activo FROM TiposPago ORDER BY Codigo','TiposPago');
+CREATE TABLE CondVenta (Codigo INTEGER PRIMARY KEY, Descripcion TEXT NOT NULL DEFAULT '', Dias INTEGER DEFAULT 0, Contado INTEGER DEFAULT 0, FechaAlta DATETIME, Observaciones TEXT DEFAULT '');
+INSERT INTO CondVenta (Codigo, Descripcion, Dias, Contado, FechaAlta, Observaciones) VALUES (1,'CONTADO',0,1,'2024-01-02',''),(2,'CUENTA CORRIENTE 30 DIAS',30,0,'2024-01-02','Factura a 30 días'),(3,'CUENTA CORRIENTE 60 DIAS',60,0,'2024-03-01','');
+CREATE TABLE TiposPago (Codigo TEXT PRIMARY KEY, Descripcion TEXT NOT NULL DEFAULT '', Activo INTEGER DEFAULT 1);
+INSERT INTO TiposPago (Codigo, Descripcion, Activo) VALUES ('EF','EFECTIVO',1),('TC','TARJETA DE CREDITO',1),('CH','CHEQUE',0);
+CREATE TABLE CtasContables (CtaInterna TEXT PRIMARY KEY, Descripcion TEXT NOT NULL DEFAULT '');
+INSERT INTO CtasContables (CtaInterna, Descripcion) VALUES ('2.1.01','PROVEEDORES'),('5.1.01','COMPRAS');
+CREATE TABLE ClieProv (Codigo INTEGER PRIMARY KEY, Denominacion TEXT NOT NULL DEFAULT '');
+INSERT INTO ClieProv (Codigo, Denominacion) VALUES (1,'CONSUMIDOR FINAL'),(2,'DISTRIBUIDORA NORTE');
+CREATE TABLE PerFiscales (PerFiscal TEXT PRIMARY KEY);
+INSERT INTO PerFiscales (PerFiscal) VALUES ('2024-01'),('2024-02');
+CREATE TABLE Conceptos (Codigo INTEGER NOT NULL, Detalle TEXT NOT NULL DEFAULT '', Tipo TEXT NOT NULL DEFAULT '');
+INSERT INTO Conceptos (Codigo, Detalle, Tipo) VALUES (1,'AJUSTE DE CAJA','ajtes'),(2,'ROTURA','ajinv');
+CREATE TABLE Imagenes (Id INTEGER PRIMARY KEY, Nombre TEXT NOT NULL DEFAULT '');
+INSERT INTO Imagenes (Id, Nombre) VALUES (1,'LOGO');
+CREATE TABLE PtosVenta (PtoVta INTEGER PRIMARY KEY, Descripcion TEXT NOT NULL DEFAULT '');
+INSERT INTO PtosVenta (PtoVta, Descripcion) VALUES (1,'CASA CENTRAL'),(2,'SUCURSAL');
+CREATE TABLE TarifasCab (Id INTEGER PRIMARY KEY, DesdeFecha DATETIME, HastaFecha DATETIME);
+INSERT INTO TarifasCab (Id, DesdeFecha, HastaFecha) VALUES (1,'2024-01-01','2024-06-30'),(2,'2024-07-01','2024-12-31');
+CREATE TABLE vTbEstadoDiagST (Codigo INTEGER PRIMARY KEY, Detalle TEXT NOT NULL DEFAULT '');
+INSERT INTO vTbEstadoDiagST (Codigo, Detalle) VALUES (1,'PENDIENTE'),(2,'DIAGNOSTICADO');
+CREATE TABLE Parametros (Id INTEGER NOT NULL, Usuario INTEGER NOT NULL DEFAULT 0, V01 TEXT DEFAULT '', PRIMARY KEY (Id, Usuario));
+INSERT INTO Parametros (Id, Usuario, V01) VALUES (3,0,'0'),(4,0,'0'),(5,0,'0'),(10,0,''),(17,0,'0'),(18,0,'0'),(20,0,'0'),(21,0,'0'),(24,0,'1'),(25,0,'0'),(27,0,'0'),(28,0,'1'),(29,0,'1'),(30,0,'1'),(35,0,'9'),(43,0,'1');
+CREATE TABLE Formularios (Id INTEGER PRIMARY KEY, Clase TEXT NOT NULL, NomForm TEXT DEFAULT '', formref INTEGER DEFAULT 0, NroCue INTEGER DEFAULT 0, Opcion TEXT DEFAULT '');
+CREATE TABLE Usuarios (Usuario INTEGER PRIMARY KEY, Nombre TEXT DEFAULT '', Clave TEXT DEFAULT '', ValorSkin TEXT DEFAULT '0', TopeDto1 REAL DEFAULT 0, TopeDto2 REAL DEFAULT 0, Liberador INTEGER DEFAULT 0, Sucursal TEXT DEFAULT '', Deposito TEXT DEFAULT '', PtoVtaSug INTEGER DEFAULT 0, PtoVtaX INTEGER DEFAULT 0, ModPrecios INTEGER DEFAULT 0, SoloUnitario INTEGER DEFAULT 0, ModDtos INTEGER DEFAULT 0, ModListaPrecio INTEGER DEFAULT 0, VueltoContado INTEGER DEFAULT 0);
+INSERT INTO Usuarios (Usuario, Nombre, Clave) VALUES (999, 'ADMINISTRADOR', '999'), (2, 'VENDEDOR', 'venta');
+CREATE TABLE OpcionesMenu (Name TEXT PRIMARY KEY, Enable INTEGER DEFAULT 1, IdForm INTEGER DEFAULT 0);
+CREATE TABLE Accesos (Usuario INTEGER NOT NULL, IdForm INTEGER NOT NULL DEFAULT 0, cName TEXT NOT NULL DEFAULT '', Permiso INTEGER DEFAULT 1);
+CREATE TABLE Alias (Codigo TEXT PRIMARY KEY, Conexion TEXT DEFAULT '');
+INSERT INTO OpcionesMenu (Name, Enable, IdForm) VALUES ('butConfGeneSucu',1,0),('butParaPara',1,0),('butConfGeneFEWS',1,0),('butTranVentAPos',1,20007),('butTranVentANeg',1,20008),('butTranVentPedi',1,20002),('butTranVentPedi2',1,20002),('butTranVentPedi3',1,20002);
+INSERT INTO Accesos (Usuario, IdForm, cName, Permiso) VALUES (2,0,'butConfGeneSucu',0),(2,0,'butParaPara',0),(2,0,'butConfGeneFEWS',0),(2,0,'butTranVentPedi',0),(2,0,'butTranVentPedi2',0),(2,0,'butTranVentPedi3',0);
+CREATE TABLE Empresas (Id INTEGER PRIMARY KEY, Denominacion TEXT DEFAULT '', Valor INTEGER DEFAULT 0, Reproc INTEGER DEFAULT 0, CancelaFicha INTEGER DEFAULT 0, NroEmpresa INTEGER DEFAULT 0, CondIVA INTEGER DEFAULT 0, NroCUIT TEXT DEFAULT '', PorIVA1 REAL DEFAULT 0, FechaSistema TEXT, EmpOperatoria INTEGER DEFAULT 0, IDWSFE INTEGER DEFAULT 0, IDWSFEBonos INTEGER DEFAULT 0, MultiCUIT INTEGER DEFAULT 0, EmpSoporte INTEGER DEFAULT 0, CtaDEU INTEGER DEFAULT 0, CtaPRO INTEGER DEFAULT 0, CtaGAS INTEGER DEFAULT 0, Moneda TEXT DEFAULT '', Cliente TEXT DEFAULT '');
+INSERT INTO Empresas (Id, Denominacion, Valor, NroEmpresa, CondIVA, NroCUIT, PorIVA1, EmpOperatoria) VALUES (1, 'EMPRESA DEMO S.A.', 50, 1, 1, '30000000007', 21, 1);
+CREATE TABLE EmpresasAuditoria (EmpOperatoria INTEGER PRIMARY KEY, Denominacion TEXT DEFAULT '', NroCUIT TEXT DEFAULT '', CondIVA INTEGER DEFAULT 0, PorIVA1 REAL DEFAULT 0);
+CREATE TABLE ServiciosWeb (Id INTEGER PRIMARY KEY, Descripcion TEXT DEFAULT '', NroCUIT TEXT DEFAULT '');
+INSERT INTO ServiciosWeb (Id, Descripcion) VALUES (2, 'FACTURA ELECTRONICA'), (4, 'BONOS FISCALES');
+CREATE TABLE LogSesiones (MachineName TEXT, Usuario INTEGER DEFAULT 0, Fecha TEXT DEFAULT '');
+CREATE TABLE ParamCripto (Clave TEXT PRIMARY KEY, glytdfq TEXT DEFAULT '', vfdpokhg TEXT DEFAULT '', oifgvbwt TEXT DEFAULT '');
+INSERT INTO ParamCripto (Clave, vfdpokhg) VALUES ('25', ''), ('30', '3');
+CREATE TABLE Entornos (Id INTEGER NOT NULL, MachineName TEXT NOT NULL DEFAULT '', Detalle TEXT DEFAULT '', Base1 TEXT DEFAULT '', Base2 TEXT DEFAULT '', Seleccionado INTEGER DEFAULT 0, PRIMARY KEY (Id, MachineName));
+INSERT INTO Entornos (Id, MachineName, Detalle, Base1, Base2) VALUES (1, '', 'EMPRESA DEMO S.A.', 'UltraNET', 'UltraNET'), (2, '', 'EMPRESA DOS S.R.L.', 'UltraNET2', 'UltraNET2');
+CREATE TABLE AddOns (Codigo TEXT PRIMARY KEY, Habilitado INTEGER DEFAULT 0);
+INSERT INTO AddOns (Codigo, Habilitado) VALUES ('ServTecnico', 1), ('TiendaNube', 0), ('WebMayorista', 0), ('SalesForce', 0);
+CREATE TABLE ParamGenerales (Id INTEGER PRIMARY KEY, GenData INTEGER DEFAULT 0, Valor INTEGER DEFAULT 0);
+INSERT INTO ParamGenerales (Id, GenData, Valor) VALUES (1, 0, 50);
+CREATE TABLE Maestros (Tipo TEXT NOT NULL, Codigo TEXT NOT NULL, Descripcion TEXT DEFAULT '', Sucursal TEXT DEFAULT '', PtoVtaGral INTEGER DEFAULT 0, Activo INTEGER DEFAULT 0, Activa INTEGER DEFAULT 0, Local INTEGER DEFAULT 0, Simbolo TEXT DEFAULT '', ValorEntero INTEGER DEFAULT 0, ValorDec INTEGER DEFAULT 0, Mascara TEXT DEFAULT '', Usuario INTEGER DEFAULT 0, NoFiscal INTEGER DEFAULT 0, Empresa INTEGER DEFAULT 0, PRIMARY KEY (Tipo, Codigo));
+CREATE TABLE PlanCuentas (CtaInterna INTEGER PRIMARY KEY, CtaSegmento TEXT NOT NULL UNIQUE, Descripcion TEXT DEFAULT '');
+INSERT INTO PlanCuentas (CtaInterna, CtaSegmento, Descripcion) VALUES
+ (1, '1.000.000.000.000.000.000.000.000', 'ACTIVO'),
+ (9, '1.001.001.001.000.000.000.000.000', 'CAJA'),
+ (10, '1.001.001.002.000.000.000.000.000', 'VALORES A DEPOSITAR'),
+ (20, '1.001.004.001.000.000.000.000.000', 'DEUDORES POR VENTAS'),
+ (35, '1.001.005.029.000.000.000.000.000', 'IVA CREDITO FISCAL'),
+ (40, '1.001.006.001.000.000.000.000.000', 'MERCADERIAS'),
+ (50, '2.001.001.001.000.000.000.000.000', 'PROVEEDORES'),
+ (51, '2.001.001.002.000.000.000.000.000', 'ACREEDORES POR GASTOS'),
+ (60, '2.001.005.001.001.000.000.000.000', 'IVA DEBITO FISCAL'),
+ (83, '4.001.001.001.000.000.000.000.000', 'VENTAS'),
+ (90, '5.001.001.001.000.000.000.000.000', 'COSTO DE MERCADERIAS VENDIDAS');
+CREATE TABLE Alicuotas (Id INTEGER PRIMARY KEY, Descripcion TEXT DEFAULT '', Activo INTEGER DEFAULT 1, CalculaIVA INTEGER DEFAULT 0, PorIVA REAL DEFAULT 0, CodAFIP INTEGER DEFAULT 0, CtaDebFiscal INTEGER DEFAULT 0, CtaCredFiscal INTEGER DEFAULT 0);
+INSERT INTO Alicuotas (Id, Descripcion, CalculaIVA, PorIVA, CodAFIP) VALUES (1, 'NO GRAVADO', 0, 0, 1), (2, 'EXENTO', 0, 0, 2), (3, 'IVA 0%', 1, 0, 3), (4, 'IVA 10,5%', 1, 10.5, 4), (5, 'IVA 21%', 1, 21, 5), (6, 'IVA 27%', 1, 27, 6);
+CREATE TABLE MCPxUsuario (Usuario INTEGER NOT NULL, Codigo TEXT NOT NULL, PRIMARY KEY (Usuario, Codigo));
+CREATE TABLE CondicionesVenta (Codigo TEXT PRIMARY KEY, Descripcion TEXT DEFAULT '', CtaCompra INTEGER DEFAULT 0, CtaCostoVta INTEGER DEFAULT 0, CtaInventario INTEGER DEFAULT 0, CtaVenta INTEGER DEFAULT 0);
+CREATE TABLE Cuentas (Codigo TEXT PRIMARY KEY, Apellido TEXT DEFAULT '', Direccion TEXT DEFAULT '', CodPostal INTEGER DEFAULT 0, Localidad TEXT DEFAULT '', Provincia TEXT DEFAULT '', Pais TEXT DEFAULT '', Telefono01 TEXT DEFAULT '', CondIVA INTEGER DEFAULT 0, NroCUIT TEXT DEFAULT '', Activo INTEGER DEFAULT 0, Zona TEXT DEFAULT '', Linea TEXT DEFAULT '', ListaPrecio INTEGER DEFAULT 0, CondVenta TEXT DEFAULT '', DiasPlazo INTEGER DEFAULT 0, TipoCta TEXT DEFAULT '', ProvGastos INTEGER DEFAULT 0, GastoCaja INTEGER DEFAULT 0, CodAFIPCL INTEGER DEFAULT 0, TipoCLI INTEGER DEFAULT 0, CliMatriz TEXT DEFAULT '', FecAlta TEXT DEFAULT '');
+CREATE TABLE Productos (Codigo TEXT PRIMARY KEY, Descripcion TEXT DEFAULT '', CalculaIVA INTEGER DEFAULT 0, PorIVA1 REAL DEFAULT 0, CodAFIP INTEGER DEFAULT 0, Activo INTEGER DEFAULT 0, Inventariable INTEGER DEFAULT 0, Moneda TEXT DEFAULT '', Categoria TEXT DEFAULT '', CtaInventario INTEGER DEFAULT 0, CtaCompra INTEGER DEFAULT 0, CtaCostoVta INTEGER DEFAULT 0, CtaVenta INTEGER DEFAULT 0, FecAlta TEXT DEFAULT '');
+CREATE TABLE Categorias (Codigo TEXT PRIMARY KEY, Descripcion TEXT DEFAULT '', CtaInventario INTEGER DEFAULT 0, CtaCompra INTEGER DEFAULT 0, CtaCostoVta INTEGER DEFAULT 0, CtaVenta INTEGER DEFAULT 0);
+INSERT INTO Categorias (Codigo, Descripcion, CtaInventario, CtaCompra, CtaCostoVta, CtaVenta) VALUES ('1', 'GENERAL', 40, 40, 90, 83);
+CREATE TABLE MediosPago (Codigo TEXT PRIMARY KEY, Descripcion TEXT DEFAULT '', TipoMCP TEXT DEFAULT '', CtaCon INTEGER DEFAULT 0, MaeCaja TEXT DEFAULT '', Activo INTEGER DEFAULT 0, EFECaja INTEGER DEFAULT 0);
+CREATE TABLE Numeradores (Usuario INTEGER NOT NULL, Id INTEGER NOT NULL, Numero INTEGER DEFAULT 0, PRIMARY KEY (Usuario, Id));
+CREATE TABLE RecargosCuotas (Cuotas INTEGER PRIMARY KEY, Recargo REAL DEFAULT 0);
+CREATE TABLE Cotizaciones (Fecha TEXT NOT NULL, Moneda TEXT NOT NULL, Cotizacion REAL DEFAULT 1, PRIMARY KEY (Fecha, Moneda));
+CREATE TABLE Periodos (Anio INTEGER NOT NULL, Mes INTEGER NOT NULL, Cerrado INTEGER DEFAULT 0, PRIMARY KEY (Anio, Mes));
+CREATE TABLE Costeo (Codigo TEXT PRIMARY KEY, Costo REAL DEFAULT 0);

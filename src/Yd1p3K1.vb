@@ -1,0 +1,59 @@
+' Dialog and menu of the data-entry base form.
+Public Module Yd1p3K1
+    ' Question with a title, a message and buttons; Mostrar gives back the pressed button's text.
+    Public Class frmMensaje
+        Inherits Form
+        Private ReadOnly lblMensaje As New Label With {.Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter}
+        Private ReadOnly pnlBotones As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 36, .FlowDirection = FlowDirection.RightToLeft}
+        Private cRespuesta As String = ""
+
+        Public Sub New()
+            FormBorderStyle = FormBorderStyle.FixedDialog
+            StartPosition = FormStartPosition.CenterScreen
+            MinimizeBox = False
+            MaximizeBox = False
+            ShowInTaskbar = False
+            ClientSize = New Size(380, 130)
+            Controls.Add(lblMensaje)
+            Controls.Add(pnlBotones)
+        End Sub
+
+        Public Sub AgregarTitulo(ByVal cTitulo As String)
+            Text = cTitulo
+        End Sub
+
+        Public Sub AgregarMensaje(ByVal cMensaje As String)
+            lblMensaje.Text = cMensaje
+        End Sub
+
+        Public Sub AgregarBoton(ByVal cTexto As String)
+            Dim b As New Button With {.Text = cTexto, .Name = "but" & cTexto}
+            AddHandler b.Click, Sub()
+                                    cRespuesta = cTexto
+                                    Close()
+                                End Sub
+            pnlBotones.Controls.Add(b)
+        End Sub
+
+        Public Function Mostrar() As String
+            ShowDialog()
+            Return cRespuesta
+        End Function
+    End Class
+
+    ' Context menu that hands the clicked option to the form's handler; the handler reads the
+    ' option from the clicked item's Name.
+    Public Class x5MenuVista
+        Inherits ContextMenuStrip
+        Private ReadOnly fOpcion As EventHandler
+
+        Public Sub New(ByVal fOpcion As EventHandler)
+            Me.fOpcion = fOpcion
+        End Sub
+
+        Protected Overrides Sub OnItemClicked(e As ToolStripItemClickedEventArgs)
+            MyBase.OnItemClicked(e)
+            fOpcion(Nothing, e)
+        End Sub
+    End Class
+End Module
