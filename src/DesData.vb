@@ -72,7 +72,7 @@ Public Module DesData
 
         ' Stores one column of a view; "0" when done.
         Public Function nAlt(ByVal oCue As Object, ByVal nUsuario As Integer, ByVal nIdForm As Long) As String
-            LANNOVIA_CONEX.Ejecuta("INSERT OR REPLACE INTO VistasCue (IdCab, Columna, Orden, OrdenInicial, Visible) VALUES (@p0, @p1, @p2, @p3, @p4)",
+            LANNOVIA_CONEX.Ejecuta("INSERT INTO VistasCue (IdCab, Columna, Orden, OrdenInicial, Visible) VALUES (@p0, @p1, @p2, @p3, @p4)",
                                    oCue.IdCab, oCue.Columna, oCue.Orden, oCue.OrdenInicial, If(oCue.Visible, 1, 0))
             Return "0"
         End Function

@@ -37,7 +37,14 @@ Public Class LANNOVIA_CONEX
     Public Shared Function Consulta(sql As String, ParamArray valores() As Object) As DataTable
         Using cn = Abrir(), cmd = Comando(cn, sql, valores), rd = cmd.ExecuteReader()
             Dim dt As New DataTable
-            dt.Load(rd)
+            For i = 0 To rd.FieldCount - 1
+                dt.Columns.Add(rd.GetName(i), rd.GetFieldType(i))
+            Next
+            While rd.Read()
+                Dim fila(rd.FieldCount - 1) As Object
+                rd.GetValues(fila)
+                dt.Rows.Add(fila)
+            End While
             Return dt
         End Using
     End Function

@@ -56,7 +56,13 @@ Partial Public Class Yd1p3K2
         Aceptar_Click(If(ValidaDatos(), "0", sMensajeERROR))
     End Sub
 
+    ' Data pages for the request now set: key fields are locked only while modifying, and a modified
+    ' record shows its own values.
     Public Overridable Sub ConfiguraInicialesControles()
+        For Each dr As DataRow In dtControles.Select("isclave = 1 AND isreadonly <> 1")
+            Dim ctl = t6Z4Mkr(dr("campo"))
+            If EsCampo(dr) AndAlso ctl IsNot Nothing Then ctl.Properties.ReadOnly = (nRequest = 2) : PintaControl(ctl)
+        Next
         ConsultaSegunRequest("", "", "", bSelectDual)
     End Sub
 

@@ -130,7 +130,7 @@ Partial Public Class x5AL
         Me.Cursor = Cursors.WaitCursor
 
         Dim d1OP As Object = New Object()
-        Dim Gp As Object = New Object()
+        Dim Gp As Object = New Funciones()
         Dim d1IM As Integer = 95
         Dim oAux1 As Object = New Object()
         Dim oAux2 As Object = New Object()
@@ -229,7 +229,7 @@ Partial Public Class x5AL
 
     Private Sub g1W2Rc(ByVal cNombre As String)
         Dim RsGtSt As Object = New Object()
-        Dim Gp As Object = New Object()
+        Dim Gp As Object = New x5AO()
         Dim bVisible As Boolean = False
 
         RsGtSt = Gp.nGetParam(43)
