@@ -12,7 +12,7 @@ CREATE TABLE FormControles (IdForm INTEGER NOT NULL, Nivel INTEGER NOT NULL DEFA
 CREATE TABLE FormGrillas (IdForm INTEGER NOT NULL, Nivel INTEGER NOT NULL DEFAULT 0, Consulta TEXT NOT NULL, Tabla TEXT NOT NULL DEFAULT '', PRIMARY KEY (IdForm, Nivel));
 CREATE TABLE VistasLlave (Id INTEGER PRIMARY KEY AUTOINCREMENT, Llave TEXT NOT NULL UNIQUE);
 CREATE TABLE VistasCab (Id INTEGER PRIMARY KEY AUTOINCREMENT, IdForm INTEGER NOT NULL, Usuario INTEGER NOT NULL);
-CREATE TABLE VistasCue (IdCab INTEGER NOT NULL, Columna TEXT NOT NULL, Orden INTEGER NOT NULL DEFAULT 0, OrdenInicial INTEGER NOT NULL DEFAULT 0, Visible INTEGER NOT NULL DEFAULT 1, PRIMARY KEY (IdCab, Columna));
+CREATE TABLE VistasCue (Id INTEGER PRIMARY KEY AUTOINCREMENT, IdCab INTEGER NOT NULL, Columna TEXT NOT NULL, Orden INTEGER NOT NULL DEFAULT 0, OrdenInicial INTEGER NOT NULL DEFAULT 0, Visible INTEGER NOT NULL DEFAULT 1);
 INSERT INTO Formularios (Id, Clase, NomForm, formref, NroCue, Opcion) VALUES (501,'med03151','Condiciones de Venta',0,0,'butCondVenta'),(502,'ltpag','Tipos de Pago',0,0,'MenuLtpag');
 INSERT INTO Accesos (Usuario, IdForm, cName, Permiso) VALUES (2,501,'',1),(2,502,'',0);
 INSERT INTO FormControles (IdForm, TipoControl, campo, label, orden, posleft, postop, poswidth, posheight, posmaxlen, ismascara, posalig, isreq, isclave, page) VALUES

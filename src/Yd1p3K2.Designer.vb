@@ -49,6 +49,9 @@ Partial Public Class Yd1p3K2
         Me.butAceptar3 = New DevExpress.XtraEditors.SimpleButton()
         Me.butCancelar3 = New DevExpress.XtraEditors.SimpleButton()
         Me.xTab01.SuspendLayout()
+        Me.xPage1.Size = New System.Drawing.Size(804, 452)
+        Me.xPage2.Size = New System.Drawing.Size(804, 452)
+        Me.xPage3.Size = New System.Drawing.Size(804, 452)
         Me.xPage1.SuspendLayout()
         Me.xPage2.SuspendLayout()
         Me.xPage3.SuspendLayout()
@@ -133,7 +136,7 @@ Partial Public Class Yd1p3K2
         'lblRegistros
         '
         Me.lblRegistros.Anchor = CType(AnchorStyles.Bottom Or AnchorStyles.Right, AnchorStyles)
-        Me.lblRegistros.Location = New System.Drawing.Point(690, 448)
+        Me.lblRegistros.Location = New System.Drawing.Point(700, 426)
         Me.lblRegistros.Name = "lblRegistros"
         '
         'xPage2

@@ -166,7 +166,7 @@ Partial Public Class Yd1p3K2
     End Sub
     Public Overridable Sub Formulario_Load(sender As Object, e As EventArgs)
 
-        Dim xTTRESS = New Globalization.CultureInfo("es-AR")
+        Dim xTTRESS = New Globalization.CultureInfo("")
 
         Threading.Thread.CurrentThread.CurrentCulture = xTTRESS
         xTab01.TabStop = False

@@ -239,7 +239,7 @@ Partial Public Class x5AL
     End Sub
     Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         ' Keys.Control compared with Modifiers requires Ctrl alone; Ctrl+Shift+F5 does not match.
-        If e.KeyValue = Keys.F5 AndAlso e.Modifiers = Keys.Control Then
+        If e.KeyCode = Keys.F5 AndAlso e.Modifiers = Keys.Control Then
             Me.Cursor = Cursors.WaitCursor
             Dim cursorForm As New Cursores
             ' Cursores is given one empty entry in cResul before it is shown.
@@ -252,7 +252,7 @@ Partial Public Class x5AL
 
             Me.Cursor = Cursors.Default
         End If
-        If e.KeyValue = Keys.F11 AndAlso e.Modifiers = Keys.Alt Then
+        If e.KeyCode = Keys.F11 AndAlso e.Modifiers = Keys.Alt Then
             Me.Cursor = Cursors.WaitCursor
             Dim frm As New estmeg
 
@@ -262,7 +262,7 @@ Partial Public Class x5AL
 
         ' Alt+F12 calls nTabFormAUTO and then shows a confirmation message; no child window is
         ' opened.
-        If e.KeyValue = Keys.F12 AndAlso e.Modifiers = Keys.Alt Then
+        If e.KeyCode = Keys.F12 AndAlso e.Modifiers = Keys.Alt Then
             Dim conexion As New LANNOVIA_CONEX
             conexion.nTabFormAUTO()
             MsgBox("Formularios OK")
@@ -270,7 +270,7 @@ Partial Public Class x5AL
 
         ' e.Alt and e.Control are tested separately, so Ctrl+Alt+0 still matches when Shift is
         ' also held.
-        If e.KeyValue = Keys.D0 AndAlso e.Alt AndAlso e.Control Then
+        If e.KeyCode = Keys.D0 AndAlso e.Alt AndAlso e.Control Then
             Me.Cursor = Cursors.WaitCursor
             Dim frm As New pollys
             OpenChildForm(frm, frm.bAcceso)
