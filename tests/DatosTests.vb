@@ -1,0 +1,135 @@
+''' <summary>Stand-ins and data of the main window: settings, company, seeding, licence, company switch, add-ons.</summary>
+Public Class DatosTests
+    Implements IDisposable
+
+    Public Sub New()
+        NuevaBase()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        NuevaBase()
+    End Sub
+
+    <Fact>
+    Public Sub ElParametroDelUsuarioPrevaleceSobreElGeneral()
+        Assert.Equal("0", Funciones.GetParam(18, 999).V01)
+        LANNOVIA_CONEX.Ejecuta("INSERT INTO Parametros (Id, Usuario, V01) VALUES (18, 999, '1')")
+        Assert.Equal("1", Funciones.GetParam(18, 999).V01)
+        Assert.Equal("0", Funciones.GetParam(18, 2).V01)
+        Assert.Equal("", Funciones.GetParam(77, 999).V01)
+    End Sub
+
+    <Fact>
+    Public Sub LaEmpresaGuardadaSeLeeTrasReiniciar()
+        Dim oEmpresa = New cEmpresa().nGet(1)
+        Assert.Equal("EMPRESA DEMO S.A.", oEmpresa.Denominacion)
+        oEmpresa.Denominacion = "OTRA S.A."
+        Assert.Equal("0", New cEmpresa().nMod(oEmpresa, 999, 0))
+        LANNOVIA_CONEX.Cadena = ""
+        Assert.Equal("OTRA S.A.", New cEmpresa().nGet(1).Denominacion)
+    End Sub
+
+    <Fact>
+    Public Sub LosDatosInicialesSeGeneranUnaSolaVez()
+        Dim w = Inicia("999", "999")
+        Dim cCuenta = "SELECT COUNT(*) FROM Maestros"
+        Dim nMaestros = CLng(LANNOVIA_CONEX.Escalar(cCuenta))
+        For Each cTipo In {"DEPOSITO CENTRAL", "ZONA GENERAL", "CAJA MAYOR", "CASA CENTRAL", "PESOS ARGENTINOS"}
+            Assert.Equal(1L, LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM Maestros WHERE Descripcion = @p0", cTipo))
+        Next
+        Assert.Equal(1L, LANNOVIA_CONEX.Escalar("SELECT GenData FROM ParamGenerales WHERE Id = 1"))
+        Invoca(w, "GenerarDatosIniciales", 3)
+        Assert.Equal(nMaestros, CLng(LANNOVIA_CONEX.Escalar(cCuenta)))
+    End Sub
+
+    <Fact>
+    Public Sub LasCuentasPorDefectoSeCompletanSinPisarLasPuestas()
+        LANNOVIA_CONEX.Ejecuta("UPDATE Empresas SET CtaGAS = 83 WHERE Id = 1")
+        Dim w = Inicia("999", "999")
+        Dim oEmpresa = New cEmpresa().nGet(1)
+        Assert.Equal({20, 50, 83}, {oEmpresa.CtaDEU, oEmpresa.CtaPRO, oEmpresa.CtaGAS})
+        Dim dt = LANNOVIA_CONEX.Consulta("SELECT Id, CtaDebFiscal, CtaCredFiscal FROM Alicuotas ORDER BY Id")
+        Assert.Equal({0L, 0L, 60L, 60L, 60L, 60L}, dt.Rows.Cast(Of DataRow).Select(Function(r) CLng(r("CtaDebFiscal"))).ToArray)
+        Assert.Equal(35L, dt.Rows(5)("CtaCredFiscal"))
+    End Sub
+
+    <Fact>
+    Public Sub ElServidorDeLicenciasRechazaYNoSeEscribeNada()
+        Dim w = Inicia("999", "999")
+        CierraMensajes()
+        Item(w, "btnPkGroup").PerformClick()
+        Assert.Equal({"El Proceso no se pudo completar.", "Falló la conexión con el servidor de licencias."}, Mensajes)
+        Assert.Equal("", LANNOVIA_CONEX.Escalar("SELECT glytdfq FROM ParamCripto WHERE Clave = '25'"))
+        Assert.False(MyGlobal.Licencia)
+        Assert.True(w.Visible)
+    End Sub
+
+    <Fact>
+    Public Sub ElCambioDeEmpresaReescribeLaConfiguracionDeLaMaquina()
+        Dim cDir = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim cArchivo = "Datos.dll.config." & Environment.MachineName
+        Try
+            IO.File.Delete(cArchivo)
+            Dim w = Inicia("999", "999")
+            LANNOVIA_CONEX.Ejecuta("UPDATE Parametros SET V01 = '1' WHERE Id = 30 AND Usuario = 0")
+            AlAbrir("eCnLogin", Sub(f)
+                                    CType(f.Controls("lstEntornos"), ListBox).SelectedIndex = 1
+                                    Pulsa(f, "btnAceptar")
+                                    CierraMensajes()
+                                End Sub)
+            Item(w, "ToolBarButton2").PerformClick()
+            Assert.Equal({"Cambia CUIT a EMPRESA DOS S.R.L."}, Mensajes)
+            Assert.Contains("value="".|sa||UltraNET2|UltraNET2""", IO.File.ReadAllText(cArchivo))
+            Assert.Equal(".|sa||UltraNET2|UltraNET2", LANNOVIA_CONEX.Cadena)
+        Finally
+            IO.File.Delete(cArchivo)
+            IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UltraNET2.db"))
+            Environment.CurrentDirectory = cDir
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LaPaginaDelServicioTecnicoSigueAlAddOnYAlParametro43()
+        Dim w = Inicia("999", "999")
+        Dim paginas = CType(Campo(w, "MyRibbon").Pages, IEnumerable).Cast(Of Object).Select(Function(p) p.Name).ToArray
+        Assert.Equal({"pagAcce", "pagConf", "pagProc", "pagServTecnico", "pagSali"}, paginas)
+        Dim grupo = CType(Campo(w, "MyRibbon").Pages(3).Groups, IEnumerable).Cast(Of Object).Single(Function(g) g.Name = "GruSTDiagnosticos")
+        Assert.True(grupo.Visible)
+        LANNOVIA_CONEX.Ejecuta("UPDATE Parametros SET V01 = '0' WHERE Id = 43")
+        Invoca(w, "g1W2Rc", "ButST")
+        Assert.False(grupo.Visible)
+        w.Cursor = Cursors.Hand
+        Item(w, "ButSTClientes").PerformClick()
+        Assert.Equal(Cursors.Default, w.Cursor)
+    End Sub
+
+    <Fact>
+    Public Sub SinConexionGuardadaPideLaConexionYCierra()
+        Dim cXml = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "d3E5Yc.xml")
+        Dim cOriginal = IO.File.ReadAllText(cXml)
+        Try
+            IO.File.WriteAllText(cXml, "<configuracion/>")
+            AlAbrir("frmConexion", Sub(f)
+                                       f.Controls("txtBase1").Text = "Prueba"
+                                       Pulsa(f, "butGuardar")
+                                   End Sub)
+            Dim w As New x5AL
+            Invoca(w, "VerificaConexion")
+            Assert.True(w.IsDisposed)
+            Assert.Equal(".\SQLExpress|sa||Prueba|UltraNET", UFunc.UFunciones.LeeXML("cadena"))
+        Finally
+            IO.File.WriteAllText(cXml, cOriginal)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LosRecursosYFechasDeArchivo()
+        Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoca(New x5AL, "LeeStr", "falta.txt"))
+        Assert.IsType(Of IO.FileNotFoundException)(ex.InnerException)
+        Dim cArchivo = IO.Path.GetTempFileName()
+        IO.File.SetLastWriteTime(cArchivo, #2024-05-06 07:08:09#)
+        Assert.Equal(#2024-05-06 07:08:09#, Invoca(New x5AL, "Tn83", cArchivo))
+        IO.File.Delete(cArchivo)
+    End Sub
+End Class
