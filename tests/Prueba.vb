@@ -56,15 +56,19 @@ Public Module Prueba
     End Sub
 
     Public Function Invoca(ByVal o As Object, ByVal cMetodo As String, ParamArray args() As Object) As Object
-        Return o.GetType.GetMethod(cMetodo, Todo).Invoke(o, args)
+        Dim t = o.GetType
+        While t.GetMethod(cMetodo, Todo) Is Nothing
+            t = t.BaseType
+        End While
+        Return t.GetMethod(cMetodo, Todo).Invoke(o, args)
     End Function
 
     Public Function Campo(ByVal o As Object, ByVal cNombre As String) As Object
         Dim t = o.GetType
-        While t.GetField(cNombre, Todo) Is Nothing
+        While t.GetField(cNombre, Todo) Is Nothing AndAlso t.GetField("_" & cNombre, Todo) Is Nothing
             t = t.BaseType
         End While
-        Return t.GetField(cNombre, Todo).GetValue(o)
+        Return If(t.GetField(cNombre, Todo), t.GetField("_" & cNombre, Todo)).GetValue(o)
     End Function
 
     Public Sub Espera(ByVal nMs As Integer)

@@ -1,0 +1,112 @@
+''' <summary>The data-entry base form: fields from layout rows, list, modify, validation, licence, views.</summary>
+Public Class AbmTests
+    Implements IDisposable
+
+    Private ReadOnly w As x5AL
+
+    Public Sub New()
+        NuevaBase()
+        w = Inicia("999", "999")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        NuevaBase()
+    End Sub
+
+    Private Function Abre() As Yd1p3K2
+        Item(w, "butCondVenta").PerformClick()
+        Return w.MdiChildren.Last
+    End Function
+
+    <Fact>
+    Public Sub LaPantallaListaLosRegistrosYArmaSusCamposPorPagina()
+        Dim f = Abre()
+        Assert.Equal("Condiciones de Venta", f.Text)
+        Assert.Equal(3, Campo(f, "GridView1").RowCount)
+        Assert.Equal("Filas: 3", Campo(f, "GridView1").FooterLabel.Text)
+        Assert.Same(Campo(f, "xPage2"), f.t6Z4Mkr("Descripcion").Parent)
+        Assert.Same(Campo(f, "xPage3"), f.t6Z4Mkr("Observaciones").Parent)
+        Assert.Equal(50, f.t6Z4Mkr("Descripcion").Properties.MaxLength)
+        Assert.True(Campo(f, "xPage1").PageVisible)
+        Assert.False(Campo(f, "xPage2").PageVisible)
+    End Sub
+
+    <Fact>
+    Public Sub ModificarMuestraElRegistroElegidoConLaClaveBloqueada()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 1
+        CType(Campo(f, "butEditar"), Button).PerformClick()
+        Assert.Equal("CUENTA CORRIENTE 30 DIAS", f.t6Z4Mkr("Descripcion").EditValue)
+        Assert.True(f.t6Z4Mkr("Codigo").Properties.ReadOnly)
+        Assert.Equal("Factura a 30 días", f.t6Z4Mkr("Observaciones").EditValue)
+        Assert.Equal("Condiciones de Venta - MODIFICANDO REGISTRO", Campo(f, "lblTitulo").Text)
+    End Sub
+
+    <Fact>
+    Public Sub UnCampoObligatorioVacioNoValida()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 0
+        f.ModificarRegistro(f, EventArgs.Empty)
+        Assert.True(f.ValidaDatos())
+        f.t6Z4Mkr("Descripcion").EditValue = "   "
+        Assert.False(f.ValidaDatos())
+        Assert.Equal("Falta Ingresar Datos Obligatorios!.", Campo(f, "sMensajeERROR"))
+    End Sub
+
+    <Fact>
+    Public Sub ConLicenciaVencidaNoSeAgregaBorraNiAcepta()
+        Dim f = Abre()
+        Assert.False(CType(Campo(f, "butAgregar"), Control).Enabled)
+        Assert.False(CType(Campo(f, "butBorrar"), Control).Enabled)
+        Assert.False(CType(Campo(f, "butAceptar"), Control).Enabled)
+        Assert.True(CType(Campo(f, "butEditar"), Control).Enabled)
+        f.ShortCutsAbm_General(f, New KeyEventArgs(Keys.Insert))
+        Assert.False(Campo(f, "xPage2").PageVisible)
+    End Sub
+
+    <Fact>
+    Public Sub NoSeCierraConUnaFichaAbierta()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 0
+        f.ModificarRegistro(f, EventArgs.Empty)
+        Dim cMensaje As String = ""
+        AlAbrir("frmMensaje", Sub(m)
+                                  cMensaje = m.Text
+                                  Pulsa(m, "butContinuar")
+                              End Sub)
+        f.Close()
+        Assert.Equal("Atención", cMensaje)
+        Assert.False(f.IsDisposed)
+        f.CancelarRegistro(f, EventArgs.Empty)
+        Assert.True(Campo(f, "xPage1").PageVisible)
+    End Sub
+
+    <Fact>
+    Public Sub LaVistaGuardadaVuelveAlAbrirDeNuevo()
+        Dim f = Abre()
+        Campo(f, "GridView1").Columns("Dias").Visible = False
+        CierraMensajes()
+        Invoca(f, "OpcionMenu_Click", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem With {.Name = "btnGuardarVista"}))
+        Assert.Equal({"Vista Guardada."}, Mensajes)
+        f.Close()
+        f = Abre()
+        Assert.False(Campo(f, "GridView1").Columns("Dias").Visible)
+        Assert.True(Campo(f, "GridView1").Columns("Descripcion").Visible)
+        AlAbrir("frmMensaje", Sub(m) Pulsa(m, "butSi"))
+        Invoca(f, "OpcionMenu_Click", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem With {.Name = "btnResetearVista"}))
+        Assert.True(Campo(f, "GridView1").Columns("Dias").Visible)
+    End Sub
+
+    <Fact>
+    Public Sub LosCombosSeLlenanDesdeLaBase()
+        Dim f = Abre()
+        Dim combo As New DevExpress.XtraEditors.LookUpEdit With {.Name = "ptovta"}
+        Invoca(f, "c6MAy7m", combo, EventArgs.Empty, "", "", "", "", "", "")
+        Dim dt As DataTable = combo.Properties.DataSource
+        Assert.Equal(CLng(LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM PtosVenta")) + 1, dt.Rows.Count)
+        Assert.Equal("PtoVta", combo.Properties.ValueMember)
+        combo.Name = "otro"
+        Invoca(f, "c6MAy7m", combo, EventArgs.Empty, "", "", "", "", "", "")
+        Assert.Same(dt, combo.Properties.DataSource)
+    End Sub
+End Class
