@@ -1,17 +1,8 @@
 ''' <summary>The data-entry base form: fields from layout rows, list, modify, validation, licence, views.</summary>
 Public Class AbmTests
-    Implements IDisposable
+    Inherits ConBaseNueva
 
-    Private ReadOnly w As x5AL
-
-    Public Sub New()
-        NuevaBase()
-        w = Inicia("999", "999")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        NuevaBase()
-    End Sub
+    Private ReadOnly w As x5AL = Inicia("999", "999")
 
     Private Function Abre() As Yd1p3K2
         Item(w, "butCondVenta").PerformClick()

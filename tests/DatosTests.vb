@@ -1,14 +1,6 @@
 ''' <summary>Stand-ins and data of the main window: settings, company, seeding, licence, company switch, add-ons.</summary>
 Public Class DatosTests
-    Implements IDisposable
-
-    Public Sub New()
-        NuevaBase()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        NuevaBase()
-    End Sub
+    Inherits ConBaseNueva
 
     <Fact>
     Public Sub ElParametroDelUsuarioPrevaleceSobreElGeneral()

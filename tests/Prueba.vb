@@ -105,3 +105,16 @@ Public Module Prueba
         Return Nothing
     End Function
 End Module
+
+''' <summary>Each test starts and ends on a fresh database, with no form open.</summary>
+Public MustInherit Class ConBaseNueva
+    Implements IDisposable
+
+    Public Sub New()
+        NuevaBase()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        NuevaBase()
+    End Sub
+End Class

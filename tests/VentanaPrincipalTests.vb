@@ -2,15 +2,7 @@ Imports DevExpress.XtraBars
 
 ''' <summary>Start of the main window, its ribbon by user and edition, and the screens it opens.</summary>
 Public Class VentanaPrincipalTests
-    Implements IDisposable
-
-    Public Sub New()
-        NuevaBase()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        NuevaBase()
-    End Sub
+    Inherits ConBaseNueva
 
     <Fact>
     Public Sub LaClaveIncorrectaRechazaYLaCorrectaAbreConLicenciaVencida()
