@@ -1,6 +1,7 @@
 CREATE TABLE Parametros (Id INTEGER NOT NULL, Usuario INTEGER NOT NULL DEFAULT 0, V01 TEXT DEFAULT '', PRIMARY KEY (Id, Usuario));
 INSERT INTO Parametros (Id, Usuario, V01) VALUES (3,0,'0'),(4,0,'0'),(5,0,'0'),(10,0,''),(17,0,'0'),(18,0,'0'),(20,0,'0'),(21,0,'1'),(24,0,'1'),(25,0,'0'),(27,0,'0'),(28,0,'1'),(29,0,'1'),(30,0,'1'),(35,0,'9'),(43,0,'1');
 CREATE TABLE Formularios (Id INTEGER PRIMARY KEY, Clase TEXT NOT NULL, NomForm TEXT DEFAULT '', formref INTEGER DEFAULT 0, NroCue INTEGER DEFAULT 0, Opcion TEXT DEFAULT '');
+INSERT INTO Formularios (Id, Clase, NomForm, formref, Opcion) VALUES (3,'frmSeleccion','Selección',0,'MenuSeleccion'),(62,'lnavega','Navegación',0,'MenuNavega');
 CREATE TABLE Usuarios (Usuario INTEGER PRIMARY KEY, Nombre TEXT DEFAULT '', Clave TEXT DEFAULT '', ValorSkin TEXT DEFAULT '0', TopeDto1 REAL DEFAULT 0, TopeDto2 REAL DEFAULT 0, Liberador INTEGER DEFAULT 0, Sucursal TEXT DEFAULT '', Deposito TEXT DEFAULT '', PtoVtaSug INTEGER DEFAULT 0, PtoVtaX INTEGER DEFAULT 0, ModPrecios INTEGER DEFAULT 0, SoloUnitario INTEGER DEFAULT 0, ModDtos INTEGER DEFAULT 0, ModListaPrecio INTEGER DEFAULT 0, VueltoContado INTEGER DEFAULT 0);
 INSERT INTO Usuarios (Usuario, Nombre, Clave) VALUES (999, 'ADMINISTRADOR', '999'), (2, 'VENDEDOR', 'venta');
 CREATE TABLE OpcionesMenu (Name TEXT PRIMARY KEY, Enable INTEGER DEFAULT 1, IdForm INTEGER DEFAULT 0);

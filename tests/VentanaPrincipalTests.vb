@@ -73,6 +73,15 @@ Public Class VentanaPrincipalTests
     End Sub
 
     <Fact>
+    Public Sub LaEntradaDeLaListaDeFormulariosEligeLaPantalla()
+        Dim w = Inicia("999", "999")
+        Item(w, "MenuSeleccion").PerformClick()
+        LANNOVIA_CONEX.Ejecuta("UPDATE Formularios SET formref = 1 WHERE Id = 3")
+        Item(w, "MenuSeleccion").PerformClick()
+        Assert.Equal({"frmSeleccion", "frmSeleccionEmpresa"}, w.MdiChildren.Select(Function(f) f.GetType.Name).ToArray)
+    End Sub
+
+    <Fact>
     Public Sub SinAccesoAlFormularioNoSeAbreNada()
         Dim w = Inicia("2", "venta")
         Item(w, "MenuLtpag").PerformClick()
