@@ -1,12 +1,14 @@
 ' Data classes of the data-entry base form: layout rows and grid query of each screen, saved grid
 ' views, and the lists of its combos.
 Public Module DesData
+    ' One query result as the DataSet the form's callers read.
+    Private Function Tabla(dt As DataTable) As DataSet
+        Dim ds As New DataSet
+        ds.Tables.Add(dt)
+        Return ds
+    End Function
+
     Public Class dsFormulario
-        Private Shared Function Tabla(dt As DataTable) As DataSet
-            Dim ds As New DataSet
-            ds.Tables.Add(dt)
-            Return ds
-        End Function
 
         ' Layout rows of form cFormNro at layout level cNivel.
         Public Function nArmaForm(ByVal cNivel As String, ByVal cFormNro As String) As DataSet
@@ -94,9 +96,7 @@ Public Module DesData
     ' Lists of the combos filled by Yd1p3K2.c6MAy7m.
     Public Class dsCombos
         Private Shared Function Lista(sql As String, ParamArray valores() As Object) As DataSet
-            Dim ds As New DataSet
-            ds.Tables.Add(LANNOVIA_CONEX.Consulta(sql, valores))
-            Return ds
+            Return Tabla(LANNOVIA_CONEX.Consulta(sql, valores))
         End Function
 
         Public Function nSelectCtasxProveedor(ByVal cModulo As String) As DataSet
