@@ -67,6 +67,7 @@ Partial Public Class Yd1p3K2
         If butAceptar.Enabled = True Then
             butAceptar.Enabled = MyGlobal.Licencia
         End If
+        butAceptar3.Enabled = butAceptar.Enabled
         ' Permissions are applied after the selection check, so they can only turn edit and delete
         ' off; add is enabled even with no row selected.
         If Not bFichaEditable Then

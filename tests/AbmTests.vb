@@ -56,6 +56,19 @@ Public Class AbmTests
     End Sub
 
     <Fact>
+    Public Sub ConLicenciaVencidaLaPagina3NoGuardaLaModificacion()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 1
+        CType(Campo(f, "butEditar"), Button).PerformClick()
+        CType(f.t6Z4Mkr("butSiguiente2"), Button).PerformClick()
+        f.t6Z4Mkr("Observaciones").EditValue = "Cambiada"
+        CType(Campo(f, "butAceptar3"), Button).PerformClick()
+        f.Formulario_KeyDown(f, New KeyEventArgs(Keys.F2))
+        Assert.Equal(0L, LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM CondVenta WHERE Observaciones = 'Cambiada'"))
+        Assert.False(CType(Campo(f, "butAceptar3"), Control).Enabled)
+    End Sub
+
+    <Fact>
     Public Sub NoSeCierraConUnaFichaAbierta()
         Dim f = Abre()
         Campo(f, "GridView1").FocusedRowHandle = 0
