@@ -42,7 +42,7 @@ Public Module DesData
 
         ' Whether user nUsuario may open form nFormNro; user 999 may open every form.
         Public Function nAcceso(ByVal nUsuario As Integer, ByVal nFormNro As Integer) As Boolean
-            Return nUsuario = 999 OrElse CInt(LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM Accesos WHERE Usuario = @p0 AND IdForm = @p1 AND Permiso = 1", nUsuario, nFormNro)) > 0
+            Return nUsuario = 999 OrElse CInt(LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM Accesos WHERE Usuario = @p0 AND IdForm = @p1 AND cName = '' AND Permiso = 1", nUsuario, nFormNro)) > 0
         End Function
     End Class
 

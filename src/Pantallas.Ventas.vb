@@ -46,6 +46,9 @@ Namespace Global.lannovia.d3EfSAL
     Public Class fat0924
         Inherits d3E5Yc.Yd1p3K2
     End Class
+    Public Class fatPedido
+        Inherits d3E5Yc.Yd1p3K2
+    End Class
     Public Class med03151
         Inherits d3E5Yc.Yd1p3K2
     End Class

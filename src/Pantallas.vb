@@ -120,3 +120,12 @@ End Class
 Public Class talonario
     Inherits Yd1p3K2
 End Class
+Public Class STClientes
+    Inherits Yd1p3K2
+End Class
+Public Class STProductos
+    Inherits Yd1p3K2
+End Class
+Public Class STBienes
+    Inherits Yd1p3K2
+End Class

@@ -190,7 +190,7 @@ Partial Public Class x5AL
                 Case Else
                     tipoPedido = 0
             End Select
-            Dim frm As New Object
+            Dim frm As New fatPedido
             OpenChildForm(frm, CBool(frm.bAcceso))
         Else
             ' The refusal replaces opening the screen. No order screen is built on this path.

@@ -275,7 +275,7 @@ Partial Public Class x5AL
         If e.Item.Name = "ButSTBienes" Then
 
             ' ButSTBienes goes through the same access check as the menu entries.
-            Dim d1Forma As Object = New Object()
+            Dim d1Forma As Object = New STBienes()
             OpenChildForm(d1Forma, d1Forma.bAcceso)
 
         End If

@@ -19,10 +19,13 @@ Partial Public Class x5AL
         LANNOVIA_CONEX.Abrir().Close()
     End Sub
 
-    ' The technical-service clients and products screens were lost with their classes.
     Private Sub Lt29()
+        Dim frm As New STClientes
+        OpenChildForm(frm, frm.bAcceso)
     End Sub
 
     Private Sub Ep5i()
+        Dim frm As New STProductos
+        OpenChildForm(frm, frm.bAcceso)
     End Sub
 End Class

@@ -199,8 +199,7 @@ Partial Public Class x5AL
         ribSali = NuevoGrupo(pagSali, "ribSali", "Salir")
         NuevoBoton(ribSali, "ToolBarButton2", "Cambiar Empresa", AddressOf ToolBarButton2_Click)
         NuevoBoton(ribSali, "btnPkGroup", "Renovar Licencia", AddressOf btnPkGroup_Click)
-        NuevoBoton(ribSali, "BT_UPD", "Cerrar", AddressOf BT_UPD_Click)
-        butSalir = NuevoBoton(ribSali, "butSalir", "Salir")
+        butSalir = NuevoBoton(ribSali, "butSalir", "Salir", AddressOf BT_UPD_Click)
 
         lblMainVersion = NuevaEtiqueta("lblMainVersion")
         lblMainEmpresa = NuevaEtiqueta("lblMainEmpresa")

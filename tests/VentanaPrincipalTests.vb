@@ -85,6 +85,7 @@ Public Class VentanaPrincipalTests
     Public Sub SinAccesoAlFormularioNoSeAbreNada()
         Dim w = Inicia("2", "venta")
         Item(w, "MenuLtpag").PerformClick()
+        Invoca(w, "MainForm_KeyDown", w, New KeyEventArgs(Keys.F11 Or Keys.Alt))
         Assert.Empty(w.MdiChildren)
     End Sub
 
@@ -96,6 +97,9 @@ Public Class VentanaPrincipalTests
         Item(w, "butTranVentPedi").PerformClick()
         Assert.Equal({"No se permite generar PEDIDOS en circuito de facturacion sin entrega de mercaderias."}, Mensajes)
         Assert.Empty(w.MdiChildren)
+        LANNOVIA_CONEX.Ejecuta("UPDATE Parametros SET V01 = '0' WHERE Id = 21")
+        Item(w, "butTranVentPedi2").PerformClick()
+        Assert.Equal("fatPedido", w.MdiChildren.Single.GetType.Name)
     End Sub
 
     <Fact>
@@ -129,9 +133,18 @@ Public Class VentanaPrincipalTests
     End Sub
 
     <Fact>
-    Public Sub CerrarCierraLaVentana()
+    Public Sub LosItemsDelServicioTecnicoAbrenSusPantallas()
         Dim w = Inicia("999", "999")
-        Item(w, "BT_UPD").PerformClick()
+        For Each cItem In {"ButSTClientes", "ButSTProductos", "ButSTBienes"}
+            Item(w, cItem).PerformClick()
+        Next
+        Assert.Equal({"STClientes", "STProductos", "STBienes"}, w.MdiChildren.Select(Function(f) f.GetType.Name).ToArray)
+    End Sub
+
+    <Fact>
+    Public Sub SalirCierraLaVentana()
+        Dim w = Inicia("999", "999")
+        Item(w, "butSalir").PerformClick()
         Assert.True(w.IsDisposed OrElse Not w.Visible)
     End Sub
 End Class
