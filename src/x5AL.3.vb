@@ -20,6 +20,7 @@ Partial Public Class x5AL
             MyRibbon.Enabled = False
 
             VerificaConexion()
+            If IsDisposed Then Exit Sub
             Ex08()
 
             MyRibbon.Pages.Clear()

@@ -116,6 +116,26 @@ Public Class DatosTests
     End Sub
 
     <Fact>
+    Public Sub TrasGuardarLaConexionTerminaYElSiguienteInicioPideElIngreso()
+        Dim cXml = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "d3E5Yc.xml")
+        Dim cOriginal = IO.File.ReadAllText(cXml)
+        Try
+            IO.File.WriteAllText(cXml, "<configuracion/>")
+            AlAbrir("frmConexion", Sub(f) Pulsa(f, "butGuardar"))
+            ' The first start ends after Guardar, so the login answer of Inicia waits for the second.
+            Dim w = Inicia("999", "999")
+            Assert.True(w.IsDisposed)
+            Assert.Equal(0, MyGlobal.UserConnected)
+            w = New x5AL
+            w.Show()
+            Assert.Equal(999, MyGlobal.UserConnected)
+            Assert.True(w.Visible)
+        Finally
+            IO.File.WriteAllText(cXml, cOriginal)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LosRecursosYFechasDeArchivo()
         Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoca(New x5AL, "LeeStr", "falta.txt"))
         Assert.IsType(Of IO.FileNotFoundException)(ex.InnerException)
