@@ -82,6 +82,7 @@ Partial Public Class x5AL
         End If
 
         If Not bConexOk Then Me.Close()
+        If IO.File.Exists("Datos.dll.config." & UFunc.UFunciones.ObtieneMachineName) Then xPARTabMig.nLeeCambioConexion()
 
         ' Element 0 is the program path, so the alias is looked up in element 1.
         Dim aArgum As String() = Environment.GetCommandLineArgs()

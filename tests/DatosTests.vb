@@ -82,6 +82,24 @@ Public Class DatosTests
     End Sub
 
     <Fact>
+    Public Sub ElReinicioSigueEnLaEmpresaCambiada()
+        Dim cDir = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Dim w = Inicia("999", "999")
+            Invoca(w, "Actu_", New With {.Base1 = "UltraNET2", .Base2 = "UltraNET2"})
+            w.Dispose()
+            LANNOVIA_CONEX.Cadena = ""
+            Inicia("999", "999")
+            Assert.Equal(".|sa||UltraNET2|UltraNET2", LANNOVIA_CONEX.Cadena)
+        Finally
+            IO.File.Delete("Datos.dll.config." & Environment.MachineName)
+            IO.File.Delete("UltraNET2.db")
+            Environment.CurrentDirectory = cDir
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LaPaginaDelServicioTecnicoSigueAlAddOnYAlParametro43()
         Dim w = Inicia("999", "999")
         Dim paginas = CType(Campo(w, "MyRibbon").Pages, IEnumerable).Cast(Of Object).Select(Function(p) p.Name).ToArray
