@@ -82,6 +82,24 @@ Public Class DatosTests
     End Sub
 
     <Fact>
+    Public Sub ElReinicioSigueEnLaEmpresaCambiada()
+        Dim cDir = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Dim w = Inicia("999", "999")
+            Invoca(w, "Actu_", New With {.Base1 = "UltraNET2", .Base2 = "UltraNET2"})
+            w.Dispose()
+            LANNOVIA_CONEX.Cadena = ""
+            Inicia("999", "999")
+            Assert.Equal(".|sa||UltraNET2|UltraNET2", LANNOVIA_CONEX.Cadena)
+        Finally
+            IO.File.Delete("Datos.dll.config." & Environment.MachineName)
+            IO.File.Delete("UltraNET2.db")
+            Environment.CurrentDirectory = cDir
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LaPaginaDelServicioTecnicoSigueAlAddOnYAlParametro43()
         Dim w = Inicia("999", "999")
         Dim paginas = CType(Campo(w, "MyRibbon").Pages, IEnumerable).Cast(Of Object).Select(Function(p) p.Name).ToArray
@@ -110,6 +128,26 @@ Public Class DatosTests
             Invoca(w, "VerificaConexion")
             Assert.True(w.IsDisposed)
             Assert.Equal(".\SQLExpress|sa||Prueba|UltraNET", UFunc.UFunciones.LeeXML("cadena"))
+        Finally
+            IO.File.WriteAllText(cXml, cOriginal)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrasGuardarLaConexionTerminaYElSiguienteInicioPideElIngreso()
+        Dim cXml = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "d3E5Yc.xml")
+        Dim cOriginal = IO.File.ReadAllText(cXml)
+        Try
+            IO.File.WriteAllText(cXml, "<configuracion/>")
+            AlAbrir("frmConexion", Sub(f) Pulsa(f, "butGuardar"))
+            ' The first start ends after Guardar, so the login answer of Inicia waits for the second.
+            Dim w = Inicia("999", "999")
+            Assert.True(w.IsDisposed)
+            Assert.Equal(0, MyGlobal.UserConnected)
+            w = New x5AL
+            w.Show()
+            Assert.Equal(999, MyGlobal.UserConnected)
+            Assert.True(w.Visible)
         Finally
             IO.File.WriteAllText(cXml, cOriginal)
         End Try
