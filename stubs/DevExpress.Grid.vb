@@ -273,10 +273,18 @@ Public Class GridViewAppearances
     Public ReadOnly Property FocusedRow As New AppearanceObject
 End Class
 
+' Lets Ctrl+0 pass: Mono's ProcessZeroKey blanks the current cell, and fails when there is none.
+Friend Class HostDataGridView
+    Inherits DataGridView
+    Protected Overrides Function ProcessDataGridViewKey(e As KeyEventArgs) As Boolean
+        Return e.KeyCode <> Keys.D0 AndAlso e.KeyCode <> Keys.NumPad0 AndAlso MyBase.ProcessDataGridViewKey(e)
+    End Function
+End Class
+
 Public Class GridView
     Inherits Component
     Private _grid As GridControl, _prevRow As Integer = GridControl.InvalidRowHandle, _custom As Form, _cm As CurrencyManager
-    Public ReadOnly Property HostGrid As New DataGridView With {
+    Public ReadOnly Property HostGrid As DataGridView = New HostDataGridView With {
         .Dock = DockStyle.Fill, .AutoGenerateColumns = False, .AllowUserToAddRows = False, .AllowUserToDeleteRows = False,
         .SelectionMode = DataGridViewSelectionMode.FullRowSelect, .MultiSelect = False, .RowHeadersWidth = 24,
         .BindingContext = New BindingContext()}

@@ -100,4 +100,17 @@ Public Class AbmTests
         Invoca(f, "c6MAy7m", combo, EventArgs.Empty, "", "", "", "", "", "")
         Assert.Same(dt, combo.Properties.DataSource)
     End Sub
+
+    <Fact>
+    Public Sub CtrlAlt0ConLaListaEnFocoAbrePollysSinTocarLaLista()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 1
+        ' The key as Mono hands it to the list with focus (modifiers in WParam): the main window sees it first.
+        For i = 1 To 2
+            Dim g As DataGridView = Campo(w.ActiveMdiChild, "GridView1").HostGrid
+            Invoca(g, "WndProc", Message.Create(g.Handle, &H100, New IntPtr(Keys.D0 Or Keys.Control Or Keys.Alt), IntPtr.Zero))
+            Assert.Equal("pollys", w.ActiveMdiChild.GetType.Name)
+        Next
+        Assert.Equal(2L, Campo(f, "GridView1").GetDataRow(1)("Codigo"))
+    End Sub
 End Class
