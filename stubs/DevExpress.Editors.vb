@@ -453,6 +453,7 @@ Public Class XtraTabPage
             If Owner Is Nothing Then Return
             If value Then
                 Owner.TabPages.Insert(Owner.AllPages.TakeWhile(Function(p) p IsNot Me).Count(Function(p) Owner.TabPages.Contains(p)), Me)
+                If Owner.SelectedTab Is Me Then Show()
             Else
                 Owner.TabPages.Remove(Me)
             End If

@@ -113,4 +113,15 @@ Public Class AbmTests
         Next
         Assert.Equal(2L, Campo(f, "GridView1").GetDataRow(1)("Codigo"))
     End Sub
+
+    <Fact>
+    Public Sub CancelarVuelveALaListaVisibleConSusFilas()
+        Dim f = Abre()
+        Campo(f, "GridView1").FocusedRowHandle = 1
+        CType(Campo(f, "butEditar"), Button).PerformClick()
+        CType(Campo(f, "butCancelar"), Button).PerformClick()
+        Assert.True(CType(Campo(f, "butEditar"), Control).Visible)
+        Assert.True(Campo(f, "GridView1").HostGrid.Visible)
+        Assert.Equal(3, Campo(f, "GridView1").RowCount)
+    End Sub
 End Class
