@@ -456,12 +456,14 @@ Public Class GridView
         Return TryCast(GetRow(rowHandle), DataRowView)?.Row
     End Function
 
-    ' Widths from the cell contents; with ColumnAutoWidth they become shares of the view's width.
+    ' Widths from the header and cell text (Mono's GetPreferredWidth gives a constant); with
+    ' ColumnAutoWidth they become shares of the view's width.
     Public Sub BestFitColumns()
         For Each c As DataGridViewColumn In HostGrid.Columns
-            Dim w = c.GetPreferredWidth(DataGridViewAutoSizeColumnMode.AllCells, True)
+            Dim w = HostGrid.Rows.Cast(Of DataGridViewRow)().Select(Function(r) Convert.ToString(r.Cells(c.Index).FormattedValue)).Append(c.HeaderText).Max(Function(t) TextRenderer.MeasureText(t, HostGrid.Font).Width) + 16
             If OptionsView.ColumnAutoWidth Then c.FillWeight = Math.Max(1, w) Else c.Width = Math.Max(c.MinimumWidth, w)
         Next
+        HostGrid.PerformLayout()
     End Sub
 
     Public Sub Focus()

@@ -124,4 +124,13 @@ Public Class AbmTests
         Assert.True(Campo(f, "GridView1").HostGrid.Visible)
         Assert.Equal(3, Campo(f, "GridView1").RowCount)
     End Sub
+
+    <Fact>
+    Public Sub CtrlF12AjustaLasColumnasASuTexto()
+        Dim f = Abre()
+        f.ShortCutsAbm_General(f, New KeyEventArgs(Keys.F12 Or Keys.Control))
+        Dim g As DataGridView = Campo(f, "GridView1").HostGrid
+        Assert.True(g.Columns("Descripcion").Width > TextRenderer.MeasureText("CUENTA CORRIENTE 30 DIAS", g.Font).Width)
+        Assert.True(g.Columns("Descripcion").Width > g.Columns("Dias").Width)
+    End Sub
 End Class
