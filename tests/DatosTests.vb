@@ -115,25 +115,6 @@ Public Class DatosTests
     End Sub
 
     <Fact>
-    Public Sub SinConexionGuardadaPideLaConexionYCierra()
-        Dim cXml = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "d3E5Yc.xml")
-        Dim cOriginal = IO.File.ReadAllText(cXml)
-        Try
-            IO.File.WriteAllText(cXml, "<configuracion/>")
-            AlAbrir("frmConexion", Sub(f)
-                                       f.Controls("txtBase1").Text = "Prueba"
-                                       Pulsa(f, "butGuardar")
-                                   End Sub)
-            Dim w As New x5AL
-            Invoca(w, "VerificaConexion")
-            Assert.True(w.IsDisposed)
-            Assert.Equal(".\SQLExpress|sa||Prueba|UltraNET", UFunc.UFunciones.LeeXML("cadena"))
-        Finally
-            IO.File.WriteAllText(cXml, cOriginal)
-        End Try
-    End Sub
-
-    <Fact>
     Public Sub TrasGuardarLaConexionTerminaYElSiguienteInicioPideElIngreso()
         Dim cXml = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "d3E5Yc.xml")
         Dim cOriginal = IO.File.ReadAllText(cXml)
@@ -144,6 +125,7 @@ Public Class DatosTests
             Dim w = Inicia("999", "999")
             Assert.True(w.IsDisposed)
             Assert.Equal(0, MyGlobal.UserConnected)
+            Assert.Equal(".\SQLExpress|sa||UltraNET|UltraNET", UFunc.UFunciones.LeeXML("cadena"))
             w = New x5AL
             w.Show()
             Assert.Equal(999, MyGlobal.UserConnected)
