@@ -1,7 +1,8 @@
 ' Stand-in for the DevExpress WinForms bars and ribbon (DevExpress.XtraBars, DevExpress.XtraBars.Ribbon),
 ' a commercial suite not available here. Written from the calls in src/. The ribbon shows as a menu strip:
-' each visible page is a top-level menu, each visible group a bold header inside it, each linked item a
-' menu entry whose click raises the item's ItemClick (the same path as BarItem.PerformClick).
+' each visible page is a top-level menu, each visible group an entry in it whose submenu holds the group's
+' linked items, each a menu entry whose click raises the item's ItemClick (the same path as
+' BarItem.PerformClick). A drop-down that would run past the screen goes on in a last entry.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 
@@ -237,7 +238,7 @@ End Class
 Public Class RibbonControl
     Inherits MenuStrip
     Implements ISupportInitialize
-    Private _initializing As Boolean, _bold As Font
+    Private _initializing As Boolean
     Public ReadOnly Property Manager As New BarManager()
     Public ReadOnly Property Pages As StandInCollection(Of RibbonPage)
     Public Sub New()
@@ -257,7 +258,7 @@ Public Class RibbonControl
         SuspendLayout()
         BarItem.ClearViews(Items)
         For Each p In Pages.Where(Function(x) x.Visible)
-            Dim top As New ToolStripMenuItem(p.Text) With {.Name = p.Name, .Tag = p}
+            Dim top As New MenuEntry(p.Text, p.Name, {}) With {.Tag = p}
             Fill(top, p) : Items.Add(top)
         Next
         ResumeLayout()
@@ -265,17 +266,52 @@ Public Class RibbonControl
     ' A change inside one page refills only that page's menu.
     Friend Sub RebuildPage(p As RibbonPage)
         If _initializing Then Return
-        Dim top = Items.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(t) t.Tag Is p)
+        Dim top = Items.OfType(Of MenuEntry)().FirstOrDefault(Function(t) t.Tag Is p)
         If top IsNot Nothing Then Fill(top, p) Else If p.Visible Then Rebuild()
     End Sub
-    Private Sub Fill(top As ToolStripMenuItem, p As RibbonPage)
-        If _bold Is Nothing Then _bold = New Font(Font, FontStyle.Bold)
+    Private Sub Fill(top As MenuEntry, p As RibbonPage)
         BarItem.ClearViews(top.DropDownItems)
+        top.Views.Clear()
         For Each g In p.Groups.Where(Function(x) x.Visible)
-            If top.DropDownItems.Count > 0 Then top.DropDownItems.Add(New ToolStripSeparator())
-            top.DropDownItems.Add(New ToolStripLabel(g.Text) With {.Name = g.Name, .Font = _bold})
-            For Each l In g.ItemLinks : top.DropDownItems.Add(l.Item.CreateView(False)) : Next
+            top.Views.Add(New MenuEntry(g.Text, g.Name, g.ItemLinks.Select(Function(l) l.Item.CreateView(False))))
         Next
+        top.Spread()
+    End Sub
+End Class
+
+' A menu entry whose submenu shows its views. Those that would run past the screen's working area
+' go on in a last entry that opens the rest; spread again each time the submenu opens, so changes
+' of visibility since are counted.
+Friend Class MenuEntry
+    Inherits ToolStripMenuItem
+    Friend ReadOnly Views As New List(Of ToolStripItem)
+    Friend Sub New(text As String, name As String, views As IEnumerable(Of ToolStripItem))
+        MyBase.New(text)
+        Me.Name = name : Me.Views.AddRange(views) : Spread()
+        AddHandler DropDownOpening, Sub() Spread()
+    End Sub
+    Friend Sub Spread()
+        Detach()
+        If Views.Count = 0 Then Return
+        Dim height = Views.Max(Function(v) v.GetPreferredSize(Size.Empty).Height + v.Margin.Vertical)
+        Dim rows = Math.Max(2, (Screen.PrimaryScreen.WorkingArea.Height - 2 * height) \ height)
+        Dim shown = 0
+        For i = 0 To Views.Count - 1
+            If Views(i).Available Then
+                If shown = rows - 1 AndAlso Views.Skip(i).Count(Function(v) v.Available) > 1 Then
+                    DropDownItems.Add(New MenuEntry("Más…", "", Views.Skip(i))) : Return
+                End If
+                shown += 1
+            End If
+            DropDownItems.Add(Views(i))
+        Next
+    End Sub
+    ' Takes the views out of the submenu, and away with the entries that held the rest.
+    Private Sub Detach()
+        For Each rest In DropDownItems.OfType(Of MenuEntry)().Where(Function(m) Not Views.Contains(m)).ToList()
+            rest.Detach() : rest.Dispose()
+        Next
+        DropDownItems.Clear()
     End Sub
 End Class
 
