@@ -84,14 +84,14 @@ Partial Public Class x5AL
             Dim bEncontro As Boolean = False
             Dim jRetorno As New Object
             jRetorno = lAccesos.Where(Function(p) p.IdForm = 20007).FirstOrDefault
-            If jRetorno.Permiso = 1 Then
+            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True
             Else
                 butTranVentAPos.Visibility = BarItemVisibility.Never
             End If
 
             jRetorno = lAccesos.Where(Function(p) p.IdForm = 20008).FirstOrDefault
-            If jRetorno.Permiso = 1 Then
+            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True
             Else
                 butTranVentANeg.Visibility = BarItemVisibility.Never
@@ -105,7 +105,7 @@ Partial Public Class x5AL
             ' Reset so the sales-menu result does not keep the order menu visible.
             bEncontro = False
             jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi").FirstOrDefault
-            If jRetorno.Permiso = 1 Then
+            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True
             Else
                 butTranVentPedi.Visibility = BarItemVisibility.Never
@@ -114,12 +114,12 @@ Partial Public Class x5AL
             ' "butTranVentPedi2" and "butTranVentPedi3" hide nothing themselves. They only keep
             ' butMenuTranPEDI visible.
             jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi2").FirstOrDefault
-            If jRetorno.Permiso = 1 Then
+            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True
             End If
 
             jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi3").FirstOrDefault
-            If jRetorno.Permiso = 1 Then
+            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True
             End If
             If bEncontro = False Then

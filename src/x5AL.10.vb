@@ -44,14 +44,14 @@ Partial Public Class x5AL
                         If eReteConn.Id > 0 And eUsuario.Id <> eReteConn.Id Then
                             eReteConn.Seleccionado = True
                             nAux = _eClsSql.nMod(eReteConn, 999, 0, True)
-                            ' The message appears before the settings are rewritten, so it shows
-                            ' even if the rewrite later fails.
+                            ' The message appears before the settings are rewritten; a rewrite that
+                            ' fails then shows its error as well.
                             MessageBox.Show("Cambia CUIT a " + eReteConn.Detalle, "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             Actu_(eReteConn)
                         End If
 
                     Catch ex As Exception
-
+                        MessageBox.Show(ex.Message, "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     End Try
                 Else
                     eCnLogin = Nothing
@@ -112,7 +112,7 @@ Partial Public Class x5AL
             _eClsSql_Open()
             i6ZB(MyGlobal.Version)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -199,6 +199,7 @@ Partial Public Class x5AL
             If Ingreso = False Then
                 bFinaliza = True
                 Me.Close()
+                Exit Sub
             End If
             Dim objParametros2 As New Object
             Dim objParam2 As New x5CW
@@ -232,7 +233,7 @@ Partial Public Class x5AL
             Call t3P1()
 
         Else
-            If MyGlobal.UserConnected = 0 Then Me.Close()
+            If MyGlobal.UserConnected = 0 Then Me.Close() : Exit Sub
         End If
 
         Dim objPuff As New Object

@@ -150,6 +150,7 @@ Partial Public Class x5AL
                 Dim children() As Form = Me.MdiChildren
                 For Each child As Form In children
                     If child.Name = childForm.Name Then
+                        childForm.Dispose()
                         childForm = Nothing
                         child.Activate()
                         Exit Sub

@@ -65,16 +65,26 @@ Public Class DatosTests
             IO.File.Delete(cArchivo)
             Dim w = Inicia("999", "999")
             LANNOVIA_CONEX.Ejecuta("UPDATE Parametros SET V01 = '1' WHERE Id = 30 AND Usuario = 0")
-            AlAbrir("eCnLogin", Sub(f)
-                                    CType(f.Controls("lstEntornos"), ListBox).SelectedIndex = 1
-                                    Pulsa(f, "btnAceptar")
-                                    CierraMensajes()
-                                End Sub)
-            Item(w, "ToolBarButton2").PerformClick()
+            Dim elige = Sub(nFila As Integer)
+                            AlAbrir("eCnLogin", Sub(f)
+                                                    CType(f.Controls("lstEntornos"), ListBox).SelectedIndex = nFila
+                                                    Pulsa(f, "btnAceptar")
+                                                    CierraMensajes()
+                                                End Sub)
+                            Item(w, "ToolBarButton2").PerformClick()
+                        End Sub
+            ' Without the shared settings file the switch shows its error after its message.
+            IO.File.Move("Datos.dll.config", "Datos.dll.config.bak")
+            elige(0)
+            IO.File.Move("Datos.dll.config.bak", "Datos.dll.config")
+            Assert.Equal(2, Mensajes.Count)
+            Mensajes.Clear()
+            elige(1)
             Assert.Equal({"Cambia CUIT a EMPRESA DOS S.R.L."}, Mensajes)
             Assert.Contains("value="".|sa||UltraNET2|UltraNET2""", IO.File.ReadAllText(cArchivo))
             Assert.Equal(".|sa||UltraNET2|UltraNET2", LANNOVIA_CONEX.Cadena)
         Finally
+            If IO.File.Exists("Datos.dll.config.bak") Then IO.File.Move("Datos.dll.config.bak", "Datos.dll.config")
             IO.File.Delete(cArchivo)
             IO.File.Delete(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UltraNET2.db"))
             Environment.CurrentDirectory = cDir

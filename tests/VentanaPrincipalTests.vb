@@ -29,12 +29,15 @@ Public Class VentanaPrincipalTests
         Dim w = Inicia("2", "mala")
         Assert.True(w.IsDisposed OrElse Not w.Visible)
         Assert.Equal(0, MyGlobal.UserConnected)
+        Assert.Equal(0L, LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM Periodos"))
     End Sub
 
     <Fact>
     Public Sub ElUsuarioNoVeLoQueSusAccesosNieganYEl999LoVeTodo()
+        LANNOVIA_CONEX.Ejecuta("DELETE FROM OpcionesMenu WHERE Name = 'butTranVentAPos'")
         Dim w = Inicia("2", "venta")
         Assert.Equal(BarItemVisibility.Never, Item(w, "butConfGeneSucu").Visibility)
+        Assert.Equal(BarItemVisibility.Never, Item(w, "butTranVentAPos").Visibility)
         Assert.False(Campo(w, "ribConfGene").Visible)
         Assert.Equal(BarItemVisibility.Never, Item(w, "butMenuTranPEDI").Visibility)
         Assert.Equal(BarItemVisibility.Always, Item(w, "butMenuTranVent").Visibility)
