@@ -1,4 +1,4 @@
-' Dialog and menu of the data-entry base form.
+' Dialog of the data-entry base form.
 Public Module Yd1p3K1
     ' Question with a title, a message and buttons; Mostrar gives back the pressed button's text.
     Public Class frmMensaje
@@ -39,21 +39,5 @@ Public Module Yd1p3K1
             ShowDialog()
             Return cRespuesta
         End Function
-    End Class
-
-    ' Context menu that hands the clicked option to the form's handler; the handler reads the
-    ' option from the clicked item's Name.
-    Public Class x5MenuVista
-        Inherits ContextMenuStrip
-        Private ReadOnly fOpcion As EventHandler
-
-        Public Sub New(ByVal fOpcion As EventHandler)
-            Me.fOpcion = fOpcion
-        End Sub
-
-        Protected Overrides Sub OnItemClicked(e As ToolStripItemClickedEventArgs)
-            MyBase.OnItemClicked(e)
-            fOpcion(Nothing, e)
-        End Sub
     End Class
 End Module

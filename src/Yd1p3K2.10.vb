@@ -153,14 +153,15 @@ Partial Public Class Yd1p3K2
 
     Private Sub MuestraMenuVista(ByVal sender As Object, ByVal e As EventArgs)
 
-        Dim menuOpciones As New x5MenuVista(AddressOf OpcionMenu_Click)
+        Dim menuOpciones As New ContextMenuStrip
+        AddHandler menuOpciones.ItemClicked, Sub(m, a) OpcionMenu_Click(a.ClickedItem, a)
 
         menuOpciones.Items.Add("Mostrar/Ocultar Lista de Campos").Name = "btnSelectorCampos"
         menuOpciones.Items.Add("Guardar Vista").Name = "btnGuardarVista"
         menuOpciones.Items.Add("Resetear Vista").Name = "btnResetearVista"
 
-        Dim x As Integer
-        Dim y As Integer
+        Dim x As Integer = MousePosition.X
+        Dim y As Integer = MousePosition.Y
 
         menuOpciones.Show(New Point(x, y))
 
@@ -177,8 +178,8 @@ Partial Public Class Yd1p3K2
         menuOpciones.Items.Add("CTRL+F12 Ajuste Columnas Grilla").Name = "btnTecla6"
         menuOpciones.Items.Add("CTRL+P Imprime Formulario").Name = "btnTecla7"
 
-        Dim x As Integer
-        Dim y As Integer
+        Dim x As Integer = MousePosition.X
+        Dim y As Integer = MousePosition.Y
 
         menuOpciones.Show(New Point(x, y))
     End Sub
@@ -188,10 +189,10 @@ Partial Public Class Yd1p3K2
         Dim resultado As String = "0"
         Dim opcion As String = ""
 
-        ' Reads the sender's Text. If that access throws, the item Name from the ToolStrip click
-        ' arguments is used instead.
+        ' Reads the clicked item's Name. If that access throws, the item Name from the ToolStrip
+        ' click arguments is used instead.
         Try
-            opcion = sender.Text
+            opcion = sender.Name
         Catch
             opcion = CType(e, System.Windows.Forms.ToolStripItemClickedEventArgs).ClickedItem.Name
         End Try

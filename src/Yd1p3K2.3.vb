@@ -36,8 +36,10 @@ Partial Public Class Yd1p3K2
 
         Dim dv As DataView
         dv = New DataView(dtControles)
-        ' The sort comes after decryption so that rows are ordered by the decrypted Orden values.
-        dv.Sort = "Orden" 'ASC
+        ' The sort comes after decryption so that rows are ordered by the decrypted Orden values,
+        ' read as numbers, since decrypted values are text.
+        dtControles.Columns.Add("nOrden", GetType(Integer), "Convert(Orden, 'System.Int32')")
+        dv.Sort = "nOrden" 'ASC
         dtControles = dv.ToTable
 
         Dim entro = False

@@ -128,10 +128,10 @@ Partial Public Class Yd1p3K2
                 Dim DtT As DataTable = s.Tables(0)
                 LlenarConRegVacio(DtT)
                 Dim dt As DataTable = s.Tables(0)
-                ' The sort compares Fechas as text, so it goes by day first, then month, then
-                ' year. CopyToDataTable throws on an empty sequence and returns a new table, so
-                ' the combo binds to a copy, not to s.Tables(0).
-                Dim sortedDt = (From row In dt Order By row("Fechas") Descending).CopyToDataTable()
+                ' The sort key puts the start date's year, month and day first, so the latest
+                ' period comes first. CopyToDataTable throws on an empty sequence and returns a new
+                ' table, so the combo binds to a copy, not to s.Tables(0).
+                Dim sortedDt = (From row In dt Order By Mid(row("Fechas"), 7, 4) & Mid(row("Fechas"), 4, 2) & Mid(row("Fechas"), 1, 2) Descending).CopyToDataTable()
                 x.Properties.DataSource = sortedDt
 
                 x.Properties.DisplayMember = "Fechas"

@@ -105,8 +105,8 @@ Partial Public Class Yd1p3K2
                                 ' only spaces counts as empty; combos are not trimmed.
                                 .Text = .Text.Trim
                                 ' A field fails when either its text or its EditValue is empty;
-                                ' ControlFoco turns a Nothing EditValue into an empty string.
-                                If (.Text.Length = 0 Or .EditValue.ToString.Length = 0) Then
+                                ' a Nothing EditValue counts as empty.
+                                If (.Text.Length = 0 Or Convert.ToString(.EditValue).Length = 0) Then
                                     sMensajeERROR = "Falta Ingresar Datos Obligatorios!." : ValidaDatos = False : .Focus()
                                 End If
                             End With
@@ -116,7 +116,7 @@ Partial Public Class Yd1p3K2
                     Case "COMBO"
                         If oData("isreq") = 1 Then
                             With t6Z4Mkr(oData("campo"))
-                                If (.Text.Length = 0 Or .EditValue.ToString.Length = 0) Then
+                                If (.Text.Length = 0 Or Convert.ToString(.EditValue).Length = 0) Then
                                     sMensajeERROR = "Falta Ingresar Datos Obligatorios!." : ValidaDatos = False : .Focus()
                                 End If
                             End With
@@ -264,7 +264,7 @@ Partial Public Class Yd1p3K2
         cms.Items.Add("CSV").Name = "btnExport_CSV"
         cms.Items.Add("Preview").Name = "btnExport_Preview"
 
-        Dim x, y As Integer
+        Dim x As Integer = MousePosition.X, y As Integer = MousePosition.Y
 
         cms.Show(New Point(x, y))
 

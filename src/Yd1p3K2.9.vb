@@ -105,9 +105,9 @@ Partial Public Class Yd1p3K2
             e.Cancel = True
         End If
 
-        ' Only for a modal form flagged bFormuModal. This lowers the shared modal count by one and
-        ' adds this form's nW and nH to the shared start size.
-        If enmpao.Modal = True Then
+        ' Only for a modal form flagged bFormuModal that really closes. This lowers the shared modal
+        ' count by one and adds this form's nW and nH to the shared start size.
+        If enmpao.Modal = True And e.Cancel = False Then
             If bFormuModal Then
                 nNroModal = nNroModal - 1
                 nIniW = nIniW + nW

@@ -90,14 +90,16 @@ Public Class AbmTests
         Dim f = Abre()
         Campo(f, "GridView1").Columns("Dias").Visible = False
         CierraMensajes()
-        Invoca(f, "OpcionMenu_Click", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem With {.Name = "btnGuardarVista"}))
+        Dim guardar As New ToolStripMenuItem("Guardar Vista") With {.Name = "btnGuardarVista"}
+        Invoca(f, "OpcionMenu_Click", guardar, New ToolStripItemClickedEventArgs(guardar))
         Assert.Equal({"Vista Guardada."}, Mensajes)
         f.Close()
         f = Abre()
         Assert.False(Campo(f, "GridView1").Columns("Dias").Visible)
         Assert.True(Campo(f, "GridView1").Columns("Descripcion").Visible)
         AlAbrir("frmMensaje", Sub(m) Pulsa(m, "butSi"))
-        Invoca(f, "OpcionMenu_Click", Nothing, New ToolStripItemClickedEventArgs(New ToolStripMenuItem With {.Name = "btnResetearVista"}))
+        Dim resetear As New ToolStripMenuItem("Resetear Vista") With {.Name = "btnResetearVista"}
+        Invoca(f, "OpcionMenu_Click", resetear, New ToolStripItemClickedEventArgs(resetear))
         Assert.True(Campo(f, "GridView1").Columns("Dias").Visible)
     End Sub
 
