@@ -163,6 +163,7 @@ Partial Public Class Yd1p3K2
         Dim x As Integer = MousePosition.X
         Dim y As Integer = MousePosition.Y
 
+        AddHandler menuOpciones.Closed, Sub() BeginInvoke(New MethodInvoker(AddressOf menuOpciones.Dispose))
         menuOpciones.Show(New Point(x, y))
 
     End Sub
@@ -181,6 +182,7 @@ Partial Public Class Yd1p3K2
         Dim x As Integer = MousePosition.X
         Dim y As Integer = MousePosition.Y
 
+        AddHandler menuOpciones.Closed, Sub() BeginInvoke(New MethodInvoker(AddressOf menuOpciones.Dispose))
         menuOpciones.Show(New Point(x, y))
     End Sub
 

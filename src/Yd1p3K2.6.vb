@@ -266,6 +266,7 @@ Partial Public Class Yd1p3K2
 
         Dim x As Integer = MousePosition.X, y As Integer = MousePosition.Y
 
+        AddHandler cms.Closed, Sub() BeginInvoke(New MethodInvoker(AddressOf cms.Dispose))
         cms.Show(New Point(x, y))
 
     End Sub
