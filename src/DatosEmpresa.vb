@@ -38,11 +38,6 @@ Public Class cEmpresa
     End Function
 End Class
 
-''' <summary>The company parameters of the first-run seeding (record 1 of Empresas).</summary>
-Public Class x5BY
-    Inherits cEmpresa
-End Class
-
 ''' <summary>A row of table Entornos: a company database (Base1, Base2) this machine can work on.</summary>
 Public Class cEntorno
     Public Property Id As Integer = 0

@@ -1,5 +1,5 @@
 ''' <summary>Record 1 of ParamGenerales: GenData (defaults already seeded) and the data Valor.</summary>
-Public Class x5DA
+Public Class cParamGeneral
     Public Property Id As Integer = 0
     Public Property GenData As Boolean = False
     Public Property Valor As Integer = 0
@@ -9,7 +9,7 @@ End Class
 ''' A row of table Maestros, the simple master tables in one: branch, deposit, currency, zone or
 ''' counter, unit, cash box and point of sale. The kind (Tipo) follows from the fields it carries.
 ''' </summary>
-Public Class x5AG
+Public Class cMaestro
     Public Property Codigo As String = ""
     Public Property Descripcion As String = ""
     Public Property Sucursal As String = ""
@@ -40,14 +40,14 @@ Public Class x5AG
 End Class
 
 ''' <summary>General parameters (record 1) and the simple master tables (Maestros).</summary>
-Public Class x5CW
+Public Class cMaestros
     Private Shared ReadOnly Tipos() As String = {"SUC", "DEP", "MON", "GEN", "UNI", "CAJ", "PVT"}
 
-    Public Function nGet(ByVal nId As Integer) As x5DA
-        Return cDatos.Leer(Of x5DA)("SELECT * FROM ParamGenerales WHERE Id = @p0", nId)
+    Public Function nGet(ByVal nId As Integer) As cParamGeneral
+        Return cDatos.Leer(Of cParamGeneral)("SELECT * FROM ParamGenerales WHERE Id = @p0", nId)
     End Function
 
-    Public Function nMod(ByVal o As x5DA, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nMod(ByVal o As cParamGeneral, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         Return cDatos.Grabar("ParamGenerales", "Id", o, False)
     End Function
 
@@ -64,7 +64,7 @@ Public Class x5CW
         Return Tipos.Min(Function(t) cDatos.Contar("SELECT COUNT(*) FROM Maestros WHERE Tipo = @p0 AND Codigo = @p1 AND (@p2 < 0 OR Empresa = @p2)", t, cCodigo, nEmpresa))
     End Function
 
-    Public Function nAlt(ByVal o As x5AG, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nAlt(ByVal o As cMaestro, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         If o.PtoVta <> "" Then
             o.Codigo = o.PtoVta
             o.Empresa = New cEmpresa().nGet(1).EmpOperatoria
@@ -74,19 +74,19 @@ Public Class x5CW
 End Class
 
 ''' <summary>An account of the chart of accounts (PlanCuentas).</summary>
-Public Class x5AP
+Public Class cPlanCuenta
     Public Property CtaInterna As Integer = 0
     Public Property CtaSegmento As String = ""
     Public Property Descripcion As String = ""
 End Class
 
-Public Class x5CS
-    Public Function nfListaCuentas() As List(Of x5AP)
-        Return cDatos.Lista(Of x5AP)("SELECT * FROM PlanCuentas ORDER BY CtaSegmento")
+Public Class cPlanCuentas
+    Public Function nfListaCuentas() As List(Of cPlanCuenta)
+        Return cDatos.Lista(Of cPlanCuenta)("SELECT * FROM PlanCuentas ORDER BY CtaSegmento")
     End Function
 
-    Public Function nGetByCtaSegmento(ByVal cSegmento As String) As x5AP
-        Return cDatos.Leer(Of x5AP)("SELECT * FROM PlanCuentas WHERE CtaSegmento = @p0", cSegmento)
+    Public Function nGetByCtaSegmento(ByVal cSegmento As String) As cPlanCuenta
+        Return cDatos.Leer(Of cPlanCuenta)("SELECT * FROM PlanCuentas WHERE CtaSegmento = @p0", cSegmento)
     End Function
 End Class
 
@@ -103,7 +103,7 @@ Public Class cAlicuota
 End Class
 
 ''' <summary>A user (Usuarios).</summary>
-Public Class x5AA
+Public Class cDataUsuario
     Public Property Usuario As Integer = 0
     Public Property Nombre As String = ""
     Public Property Clave As String = ""
@@ -127,13 +127,13 @@ End Class
 ''' nGet(id) gives the tax rate with that Id, or else the user with that number. nMod saves any
 ''' of the three; nAlt adds a user.
 ''' </summary>
-Public Class x5AO
+Public Class cParametros
     Public Function nGet(ByVal nId As Integer, Optional ByVal nUsuario As Integer = -1) As Object
         If nUsuario >= 0 Then Return Funciones.GetParam(nId, nUsuario)
         If cDatos.Contar("SELECT COUNT(*) FROM Alicuotas WHERE Id = @p0", nId) > 0 Then
             Return cDatos.Leer(Of cAlicuota)("SELECT * FROM Alicuotas WHERE Id = @p0", nId)
         End If
-        Return cDatos.Leer(Of x5AA)("SELECT * FROM Usuarios WHERE Usuario = @p0", nId)
+        Return cDatos.Leer(Of cDataUsuario)("SELECT * FROM Usuarios WHERE Usuario = @p0", nId)
     End Function
 
     Public Function nGetParam(ByVal nId As Integer, Optional ByVal nUsuario As Integer = -1) As UserConnection
@@ -143,7 +143,7 @@ Public Class x5AO
     ''' <summary>A setting is saved as the given user's own value.</summary>
     Public Function nMod(ByVal o As Object, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         If TypeOf o Is cAlicuota Then Return cDatos.Grabar("Alicuotas", "Id", o, False)
-        If TypeOf o Is x5AA Then Return cDatos.Grabar("Usuarios", "Usuario", o, False)
+        If TypeOf o Is cDataUsuario Then Return cDatos.Grabar("Usuarios", "Usuario", o, False)
         Try
             LANNOVIA_CONEX.Ejecuta("INSERT OR REPLACE INTO Parametros (Id, Usuario, V01) VALUES (@p0, @p1, @p2)", o.Id, nUsuario, o.V01)
             Return "0"
@@ -152,7 +152,7 @@ Public Class x5AO
         End Try
     End Function
 
-    Public Function nAlt(ByVal o As x5AA, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nAlt(ByVal o As cDataUsuario, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         Return cDatos.Grabar("Usuarios", "", o, True)
     End Function
 
@@ -164,7 +164,7 @@ Public Class x5AO
 End Class
 
 ''' <summary>A sale condition (CondicionesVenta).</summary>
-Public Class x5AI
+Public Class cCondicionVenta
     Public Property Codigo As String = ""
     Public Property Descripcion As String = ""
     Public Property CtaCompra As Integer = 0
@@ -173,18 +173,18 @@ Public Class x5AI
     Public Property CtaVenta As Integer = 0
 End Class
 
-Public Class x5CC
+Public Class cCondicionesVenta
     Public Function nCount(ByVal cCodigo As String) As Integer
         Return cDatos.Contar("SELECT COUNT(*) FROM CondicionesVenta WHERE Codigo = @p0", cCodigo)
     End Function
 
-    Public Function nAlt(ByVal o As x5AI, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nAlt(ByVal o As cCondicionVenta, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         Return cDatos.Grabar("CondicionesVenta", "", o, True)
     End Function
 End Class
 
 ''' <summary>A customer or supplier account (Cuentas, TipoCta CLI or PRO).</summary>
-Public Class x5CJ
+Public Class cDataCuenta
     Public Property Codigo As String = ""
     Public Property Apellido As String = ""
     Public Property Direccion As String = ""
@@ -215,12 +215,12 @@ Public Class x5CJ
     End Sub
 End Class
 
-Public Class x5CI
+Public Class cCuentas
     Public Function nCount(ByVal cCodigo As String) As Integer
         Return cDatos.Contar("SELECT COUNT(*) FROM Cuentas WHERE Codigo = @p0", cCodigo)
     End Function
 
-    Public Function nAlt(ByVal o As x5CJ, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nAlt(ByVal o As cDataCuenta, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         Return cDatos.Grabar("Cuentas", "", o, True)
     End Function
 
@@ -234,7 +234,7 @@ Public Class x5CI
 End Class
 
 ''' <summary>A billing item (Productos).</summary>
-Public Class x5ZZ
+Public Class cProducto
     Public Property Codigo As String = ""
     Public Property Descripcion As String = ""
     Public Property CalculaIVA As Boolean = False
@@ -251,20 +251,20 @@ Public Class x5ZZ
     Public Property FecAlta As String = ""
 End Class
 
-Public Class x5CU
+Public Class cProductos
     Public Function nCount(ByVal cCodigo As String) As Integer
         Return cDatos.Contar("SELECT COUNT(*) FROM Productos WHERE Codigo = @p0", cCodigo)
     End Function
 
     ''' <summary>The seeded items carry no supplier codes or bar codes, so the two counts are not used.</summary>
-    Public Function nAlt(ByVal o As x5ZZ, ByVal nUsuario As Integer, ByVal nEmpresa As Integer,
+    Public Function nAlt(ByVal o As cProducto, ByVal nUsuario As Integer, ByVal nEmpresa As Integer,
                          Optional ByVal nVecesCodProv As Integer = 0, Optional ByVal nVecesCodBarra As Integer = 0) As String
         Return cDatos.Grabar("Productos", "", o, True)
     End Function
 End Class
 
 ''' <summary>A product category with its default accounts (Categorias).</summary>
-Public Class x5KB
+Public Class cCategoria
     Public Property Codigo As String = ""
     Public Property Descripcion As String = ""
     Public Property CtaInventario As Integer = 0
@@ -273,14 +273,14 @@ Public Class x5KB
     Public Property CtaVenta As Integer = 0
 End Class
 
-Public Class x5CG
-    Public Function nGet(ByVal cCodigo As String) As x5KB
-        Return cDatos.Leer(Of x5KB)("SELECT * FROM Categorias WHERE Codigo = @p0", cCodigo)
+Public Class cCategorias
+    Public Function nGet(ByVal cCodigo As String) As cCategoria
+        Return cDatos.Leer(Of cCategoria)("SELECT * FROM Categorias WHERE Codigo = @p0", cCodigo)
     End Function
 End Class
 
 ''' <summary>A payment method (MediosPago).</summary>
-Public Class x5KC
+Public Class cMedioPago
     Public Property Codigo As String = ""
     Public Property Descripcion As String = ""
     Public Property TipoMCP As String = ""
@@ -290,18 +290,18 @@ Public Class x5KC
     Public Property EFECaja As Boolean = False
 End Class
 
-Public Class x5CF
+Public Class cMediosPago
     Public Function nCount(ByVal cCodigo As String) As Integer
         Return cDatos.Contar("SELECT COUNT(*) FROM MediosPago WHERE Codigo = @p0", cCodigo)
     End Function
 
-    Public Function nAlt(ByVal o As x5KC, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
+    Public Function nAlt(ByVal o As cMedioPago, ByVal nUsuario As Integer, ByVal nEmpresa As Integer) As String
         Return cDatos.Grabar("MediosPago", "", o, True)
     End Function
 End Class
 
 ''' <summary>Document numerators per user (Numeradores) and the zero-instalment surcharge.</summary>
-Public Class x5CQ
+Public Class cNumeradores
     Public Function nGeneraNumeradores(ByVal nUsuario As Integer, ByVal nCantidad As Integer) As String
         For n = 1 To nCantidad
             LANNOVIA_CONEX.Ejecuta("INSERT OR IGNORE INTO Numeradores (Usuario, Id, Numero) VALUES (@p0, @p1, 0)", nUsuario, n)
@@ -316,11 +316,11 @@ Public Class x5CQ
 End Class
 
 ''' <summary>Import of the postal codes spreadsheet; no spreadsheet reader is part of this program.</summary>
-Public Class x5AH
+Public Class frmImportaCodPostal
     Inherits Form
 End Class
 
 ''' <summary>Import of the chart of accounts spreadsheet; no spreadsheet reader is part of this program.</summary>
-Public Class x5AD
+Public Class frmImportaPlanCuentas
     Inherits Form
 End Class

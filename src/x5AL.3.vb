@@ -202,18 +202,18 @@ Partial Public Class x5AL
                 Exit Sub
             End If
             Dim objParametros2 As New Object
-            Dim objParam2 As New x5CW
+            Dim objParam2 As New cMaestros
 
 
             '----------------------------------------------------------
             objParametros2 = objParam2.nGet(1)
             ' Numbering is generated only while the stored value is below 54.
             If objParametros2.Valor < 54 Then
-                Dim objXparam As New x5CQ
+                Dim objXparam As New cNumeradores
                 objXparam.nGeneraNumeradores(999, 19)
             End If
             '----------------------------------------------------------
-            Dim ObjXnum2 As New x5CQ
+            Dim ObjXnum2 As New cNumeradores
             ObjXnum2.nGeneraRecargoCuotaCero()
             Dim objParamX As New Object
             objParamX = Funciones.GetParam(17, MyGlobal.UserConnected)
@@ -268,7 +268,7 @@ Partial Public Class x5AL
         Call RegistrarOpcionesMenu()
 
         Dim objParam35 As New Object
-        Dim objParamCux As New x5AO
+        Dim objParamCux As New cParametros
 
         objParam35 = objParamCux.nGetParam(35)
 

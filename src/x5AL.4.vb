@@ -16,7 +16,7 @@ Partial Public Class x5AL
         ' A relative path resolves against the current working directory, which is not necessarily
         ' the program folder.
         If System.IO.File.Exists(archivo) Then
-            Dim frmCodPostal As Object = New d3E5Yc.x5AH
+            Dim frmCodPostal As Object = New d3E5Yc.frmImportaCodPostal
             ' ShowDialog blocks until the import form closes, so the import has finished before
             ' the checks below read the chart of accounts.
             frmCodPostal.ShowDialog()
@@ -24,20 +24,20 @@ Partial Public Class x5AL
         'Import PLAN DE CUENTAS
         archivo = ".\Planilla Migracion PLANCUENTAS.xlsx"
         If System.IO.File.Exists(archivo) Then
-            Dim frmPlanCuentas As Object = New d3E5Yc.x5AD
+            Dim frmPlanCuentas As Object = New d3E5Yc.frmImportaPlanCuentas
             frmPlanCuentas.ShowDialog()
         End If
         ' PASO 2 /////////////////////////////////////////////////////////////////////////////
         'Actualizo Parametros Generales
-        Dim paramGeneral As Object = New d3E5Yc.x5DA
-        Dim paramGeneralCtl As Object = New d3E5Yc.x5CW
+        Dim paramGeneral As Object = New d3E5Yc.cParamGeneral
+        Dim paramGeneralCtl As Object = New d3E5Yc.cMaestros
 
         ' When GenData is already True, the routine does nothing beyond the optional imports
         ' above.
         paramGeneral = paramGeneralCtl.nGet(1)
         If Not paramGeneral.GenData Then
-            Dim paramSinUso As Object = New d3E5Yc.x5DA
-            Dim planCuentasCtl As Object = New d3E5Yc.x5CW
+            Dim paramSinUso As Object = New d3E5Yc.cParamGeneral
+            Dim planCuentasCtl As Object = New d3E5Yc.cMaestros
             ' When this count is above zero, nothing below is seeded; the flag is only set and
             ' saved, so later runs skip the defaults for good.
             cantidad = planCuentasCtl.nCountSinParam
@@ -48,8 +48,8 @@ Partial Public Class x5AL
             Else
                 'esta en blanco el plan
                 ' Si todavía no hay importación realizada
-                Dim cuentasCtl As Object = New d3E5Yc.x5CS
-                Dim listaCuentas As New List(Of x5AP)
+                Dim cuentasCtl As Object = New d3E5Yc.cPlanCuentas
+                Dim listaCuentas As New List(Of cPlanCuenta)
                 listaCuentas = cuentasCtl.nfListaCuentas
                 ' With no accounts the form closes. The seeding sits in the Else branch, so none
                 ' of it runs, and GenData stays False, so this check repeats on the next start.
@@ -62,8 +62,8 @@ Partial Public Class x5AL
                 Else
                     'Moneda - Asigna Pesos
                     '////////////////////////////////////////
-                    Dim paramEmpresa As Object = New d3E5Yc.x5DA
-                    Dim paramEmpresaCtl As Object = New d3E5Yc.x5BY
+                    Dim paramEmpresa As Object = New d3E5Yc.cParamGeneral
+                    Dim paramEmpresaCtl As Object = New d3E5Yc.cEmpresa
                     paramEmpresa = paramEmpresaCtl.nGet(1)
                     paramEmpresa.Moneda = "PES"
                     paramEmpresa.IDWSFE = "2"
@@ -81,10 +81,10 @@ Partial Public Class x5AL
                     ' other value only rate 1 is active, and rates 3, 4 and 6 are always switched
                     ' off. The rate picked for each billing item and the value written to
                     ' parameter 24 follow this same split, so change them together.
-                    Dim alicuota As Object = New d3E5Yc.x5AA
+                    Dim alicuota As Object = New d3E5Yc.cDataUsuario
                     ' alicuota and alicuotaCtl are declared outside the Try blocks because the
                     ' billing items further down reuse them to copy the rate data.
-                    Dim alicuotaCtl As Object = New d3E5Yc.x5AO
+                    Dim alicuotaCtl As Object = New d3E5Yc.cParametros
                     alicuota = alicuotaCtl.nGet(1)
                     alicuota.Activo = IIf(paramEmpresa.CondIVA = 1, False, True)
                     resultado = alicuotaCtl.nMod(alicuota, 999, 0)
@@ -113,8 +113,8 @@ Partial Public Class x5AL
                         ' Every object here is declared As Object, so members bind at run time. A
                         ' misspelled member fails only when reached, and inside these Try blocks
                         ' that just leaves this record out while the rest continues.
-                        Dim sucursal As Object = New d3E5Yc.x5AG
-                        Dim sucursalCtl As Object = New d3E5Yc.x5CW
+                        Dim sucursal As Object = New d3E5Yc.cMaestro
+                        Dim sucursalCtl As Object = New d3E5Yc.cMaestros
                         cantidad = sucursalCtl.nCount("1")
                         If cantidad = 0 Then
                             ' Branch "1" is reused as the branch of the warehouse, cash box, point
@@ -131,8 +131,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim deposito As Object = New d3E5Yc.x5AG
-                        Dim depositoCtl As Object = New d3E5Yc.x5CW
+                        Dim deposito As Object = New d3E5Yc.cMaestro
+                        Dim depositoCtl As Object = New d3E5Yc.cMaestros
                         cantidad = depositoCtl.nCount("1")
                         If cantidad = 0 Then
                             deposito.Codigo = "1"
@@ -147,8 +147,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim moneda As Object = New d3E5Yc.x5AG
-                        Dim monedaCtl As Object = New d3E5Yc.x5CW
+                        Dim moneda As Object = New d3E5Yc.cMaestro
+                        Dim monedaCtl As Object = New d3E5Yc.cMaestros
                         cantidad = monedaCtl.nCount("PES")
                         If cantidad = 0 Then
                             ' "PES" has to match the currency already set on the company
@@ -165,8 +165,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim zona As Object = New d3E5Yc.x5AG
-                        Dim zonaCtl As Object = New d3E5Yc.x5CW
+                        Dim zona As Object = New d3E5Yc.cMaestro
+                        Dim zonaCtl As Object = New d3E5Yc.cMaestros
                         cantidad = zonaCtl.nCount("1")
                         If cantidad = 0 Then
                             ' Zone "1" is assigned to the sample customer and to all three sample
@@ -181,8 +181,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim mostrador As Object = New d3E5Yc.x5AG
-                        Dim mostradorCtl As Object = New d3E5Yc.x5CW
+                        Dim mostrador As Object = New d3E5Yc.cMaestro
+                        Dim mostradorCtl As Object = New d3E5Yc.cMaestros
                         ' The counter entry uses code "0", apart from the "1" used by the other
                         ' master records.
                         cantidad = mostradorCtl.nCount("0")
@@ -197,8 +197,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim unidad As Object = New d3E5Yc.x5AG
-                        Dim unidadCtl As Object = New d3E5Yc.x5CW
+                        Dim unidad As Object = New d3E5Yc.cMaestro
+                        Dim unidadCtl As Object = New d3E5Yc.cMaestros
                         cantidad = unidadCtl.nCount("UNI")
                         If cantidad = 0 Then
                             unidad.Codigo = "UNI"
@@ -219,8 +219,8 @@ Partial Public Class x5AL
                     'GRABAR CAJAS MAYOR
                     '////////////////////////////////
                     Try
-                        Dim caja As Object = New d3E5Yc.x5AG
-                        Dim cajaCtl As Object = New d3E5Yc.x5CW
+                        Dim caja As Object = New d3E5Yc.cMaestro
+                        Dim cajaCtl As Object = New d3E5Yc.cMaestros
                         cantidad = cajaCtl.nCount("1")
                         If cantidad = 0 Then
                             ' Cash box "1" is the MaeCaja of all four payment methods created
@@ -238,8 +238,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim ptoVenta As Object = New d3E5Yc.x5AG
-                        Dim ptoVentaCtl As Object = New d3E5Yc.x5CW
+                        Dim ptoVenta As Object = New d3E5Yc.cMaestro
+                        Dim ptoVentaCtl As Object = New d3E5Yc.cMaestros
                         ' Unlike the other counts, this one also filters by the company's
                         ' EmpOperatoria.
                         cantidad = ptoVentaCtl.nCount("99", paramEmpresa.EmpOperatoria)
@@ -262,7 +262,7 @@ Partial Public Class x5AL
                     'USUARIOS
                     '////////////////////////////////
                     Try
-                        Dim numeradores As Object = New d3E5Yc.x5CQ
+                        Dim numeradores As Object = New d3E5Yc.cNumeradores
                         ' The numerators are generated for the connected user, not for user 999.
                         numeradores.nGeneraNumeradores(MyGlobal.UserConnected, 19)
                         numeradores = Nothing
@@ -273,8 +273,8 @@ Partial Public Class x5AL
                     'CONDVTA
                     '////////////////////////////////
                     Try
-                        Dim condVenta As Object = New d3E5Yc.x5AI
-                        Dim condVentaCtl As Object = New d3E5Yc.x5CC
+                        Dim condVenta As Object = New d3E5Yc.cCondicionVenta
+                        Dim condVentaCtl As Object = New d3E5Yc.cCondicionesVenta
                         cantidad = condVentaCtl.nCount("1")
                         If cantidad = 0 Then
                             condVenta.Codigo = "1"
@@ -294,8 +294,8 @@ Partial Public Class x5AL
                     'GRABAR CLIENTES
                     '////////////////////////////////
                     Try
-                        Dim cliente As Object = New d3E5Yc.x5CJ
-                        Dim clienteCtl As Object = New d3E5Yc.x5CI
+                        Dim cliente As Object = New d3E5Yc.cDataCuenta
+                        Dim clienteCtl As Object = New d3E5Yc.cCuentas
                         cantidad = clienteCtl.nCount("1")
                         If cantidad = 0 Then
                             cliente.Codigo = "1"
@@ -330,8 +330,8 @@ Partial Public Class x5AL
                     'GRABAR PROVEEDORES
                     '////////////////////////////////
                     Try
-                        Dim proveedor As Object = New d3E5Yc.x5CJ
-                        Dim proveedorCtl As Object = New d3E5Yc.x5CI
+                        Dim proveedor As Object = New d3E5Yc.cDataCuenta
+                        Dim proveedorCtl As Object = New d3E5Yc.cCuentas
                         cantidad = proveedorCtl.nCount("500001")
                         ' The three sample suppliers differ only in code, name, CUIT, payment
                         ' terms and the ProvGastos/GastoCaja flags. They cover goods on a 30-day
@@ -370,8 +370,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim proveedor As Object = New d3E5Yc.x5CJ
-                        Dim proveedorCtl As Object = New d3E5Yc.x5CI
+                        Dim proveedor As Object = New d3E5Yc.cDataCuenta
+                        Dim proveedorCtl As Object = New d3E5Yc.cCuentas
                         cantidad = proveedorCtl.nCount("500002")
                         If cantidad = 0 Then
                             proveedor.Codigo = "500002"
@@ -406,8 +406,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim proveedor As Object = New d3E5Yc.x5CJ
-                        Dim proveedorCtl As Object = New d3E5Yc.x5CI
+                        Dim proveedor As Object = New d3E5Yc.cDataCuenta
+                        Dim proveedorCtl As Object = New d3E5Yc.cCuentas
                         cantidad = proveedorCtl.nCount("500003")
                         If cantidad = 0 Then
                             proveedor.Codigo = "500003"
@@ -445,8 +445,8 @@ Partial Public Class x5AL
                     'GRABAR DESCRIPCIÓN ITEM FACTURACIÓN
                     '////////////////////////////////
                     Try
-                        Dim detalle As Object = New d3E5Yc.x5ZZ
-                        Dim detalleCtl As Object = New d3E5Yc.x5CU
+                        Dim detalle As Object = New d3E5Yc.cProducto
+                        Dim detalleCtl As Object = New d3E5Yc.cProductos
                         cantidad = detalleCtl.nCount("*")
                         If cantidad = 0 Then
                             detalle.Codigo = "*"
@@ -468,8 +468,8 @@ Partial Public Class x5AL
                             detalle.Moneda = "PES"
 
                             ' Leo  1 registro para poder tomar las cuentas default
-                            Dim cuentasDefault As Object = New d3E5Yc.x5KB
-                            Dim cuentasDefaultCtl As Object = New d3E5Yc.x5CG
+                            Dim cuentasDefault As Object = New d3E5Yc.cCategoria
+                            Dim cuentasDefaultCtl As Object = New d3E5Yc.cCategorias
                             ' Both billing items copy their four accounts from default-accounts
                             ' record "1"; Categoria "1" points at the same record.
                             cuentasDefault = cuentasDefaultCtl.nGet("1")
@@ -488,8 +488,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim detalle As Object = New d3E5Yc.x5ZZ
-                        Dim detalleCtl As Object = New d3E5Yc.x5CU
+                        Dim detalle As Object = New d3E5Yc.cProducto
+                        Dim detalleCtl As Object = New d3E5Yc.cProductos
                         cantidad = detalleCtl.nCount("**")
                         If cantidad = 0 Then
                             detalle.Codigo = "**"
@@ -513,8 +513,8 @@ Partial Public Class x5AL
                             detalle.Moneda = "PES"
 
                             ' Leo  1 registro para poder tomar las cuentas default
-                            Dim cuentasDefault As Object = New d3E5Yc.x5KB
-                            Dim cuentasDefaultCtl As Object = New d3E5Yc.x5CG
+                            Dim cuentasDefault As Object = New d3E5Yc.cCategoria
+                            Dim cuentasDefaultCtl As Object = New d3E5Yc.cCategorias
                             cuentasDefault = cuentasDefaultCtl.nGet("1")
                             detalle.Categoria = "1"
                             detalle.CtaInventario = cuentasDefault.CtaInventario
@@ -534,9 +534,9 @@ Partial Public Class x5AL
                     'MEDIOS DE PAGO CAJA MAYOR
                     '////////////////////////////////
                     Try
-                        Dim medioPago As Object = New d3E5Yc.x5KC
-                        Dim medioPagoCtl As Object = New d3E5Yc.x5CF
-                        medioPago = New d3E5Yc.x5KC
+                        Dim medioPago As Object = New d3E5Yc.cMedioPago
+                        Dim medioPagoCtl As Object = New d3E5Yc.cMediosPago
+                        medioPago = New d3E5Yc.cMedioPago
                         cantidad = medioPagoCtl.nCount("EFECM")
                         If cantidad = 0 Then
                             medioPago.Codigo = "EFECM"
@@ -552,7 +552,7 @@ Partial Public Class x5AL
 
                         ' A new instance is created before each code so fields set for one method,
                         ' such as EFECaja, do not carry into the next one.
-                        medioPago = New d3E5Yc.x5KC
+                        medioPago = New d3E5Yc.cMedioPago
                         cantidad = medioPagoCtl.nCount("CHECM")
                         If cantidad = 0 Then
                             medioPago.Codigo = "CHECM"
@@ -564,7 +564,7 @@ Partial Public Class x5AL
                             resultado = medioPagoCtl.nAlt(medioPago, 999, 0)
                         End If
 
-                        medioPago = New d3E5Yc.x5KC
+                        medioPago = New d3E5Yc.cMedioPago
                         cantidad = medioPagoCtl.nCount("TARCM")
                         If cantidad = 0 Then
                             medioPago.Codigo = "TARCM"
@@ -576,7 +576,7 @@ Partial Public Class x5AL
                             resultado = medioPagoCtl.nAlt(medioPago, 999, 0)
                         End If
 
-                        medioPago = New d3E5Yc.x5KC
+                        medioPago = New d3E5Yc.cMedioPago
                         cantidad = medioPagoCtl.nCount("OTRCM")
                         If cantidad = 0 Then
                             medioPago.Codigo = "OTRCM"
@@ -593,8 +593,8 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim parametro As Object = New d3E5Yc.x5AA
-                        Dim parametroCtl As Object = New d3E5Yc.x5AO
+                        Dim parametro As Object = New d3E5Yc.cDataUsuario
+                        Dim parametroCtl As Object = New d3E5Yc.cParametros
                         ' Each parameter is updated only when found (Id <> 0); a missing one is
                         ' skipped, not created.
                         parametro = parametroCtl.nGet(3, 999)
@@ -645,8 +645,8 @@ Partial Public Class x5AL
 
                     'Create User Perfiles 
                     Try
-                        Dim usuarioAdmin As Object = New d3E5Yc.x5AA
-                        Dim usuarioCtl As Object = New d3E5Yc.x5AO
+                        Dim usuarioAdmin As Object = New d3E5Yc.cDataUsuario
+                        Dim usuarioCtl As Object = New d3E5Yc.cParametros
                         ' User 999 gets branch "1", warehouse "1" and point of sale 99, all seeded
                         ' above.
                         usuarioAdmin = usuarioCtl.nGet(999)
@@ -673,20 +673,20 @@ Partial Public Class x5AL
 
                     If modoInstalacion = 2 Then
                         Try
-                            Dim param20 As Object = New d3E5Yc.x5AA
-                            Dim param20Ctl As Object = New d3E5Yc.x5AO
+                            Dim param20 As Object = New d3E5Yc.cDataUsuario
+                            Dim param20Ctl As Object = New d3E5Yc.cParametros
                             param20 = param20Ctl.nGetParam(20, 999)
                             param20.V01 = "1"
                             resultado = param20Ctl.nMod(param20, MyGlobal.UserConnected, 0)
 
-                            Dim param27 As Object = New d3E5Yc.x5AA
-                            Dim param27Ctl As Object = New d3E5Yc.x5AO
+                            Dim param27 As Object = New d3E5Yc.cDataUsuario
+                            Dim param27Ctl As Object = New d3E5Yc.cParametros
                             param27 = param27Ctl.nGetParam(27)
                             param27.V01 = "1"
                             resultado = param27Ctl.nMod(param27, MyGlobal.UserConnected, 0)
 
-                            Dim usuarioUno As Object = New d3E5Yc.x5AA
-                            Dim usuarioUnoCtl As Object = New d3E5Yc.x5AO
+                            Dim usuarioUno As Object = New d3E5Yc.cDataUsuario
+                            Dim usuarioUnoCtl As Object = New d3E5Yc.cParametros
                             With usuarioUno
                                 .Usuario = 1
                                 .Nombre = "USUARIO 1"
@@ -709,13 +709,13 @@ Partial Public Class x5AL
                             ' Each following step runs only while the one before it returned "0".
                             resultado = usuarioUnoCtl.nAlt(usuarioUno, MyGlobal.UserConnected, 0)
                             If resultado = "0" Then
-                                Dim permisos As Object = New d3E5Yc.x5CJ
+                                Dim permisos As Object = New d3E5Yc.cDataCuenta
                                 ' This call's outcome is not stored, so the next check still tests
                                 ' the result of the insert.
                                 permisos.GeneraPermisosxUsuario(modoInstalacion)
                             End If
                             If resultado = "0" Then
-                                Dim cajaUsuario As Object = New d3E5Yc.x5CI
+                                Dim cajaUsuario As Object = New d3E5Yc.cCuentas
                                 resultado = cajaUsuario.nGeneraCajaxUsuario
                             End If
                             If resultado = "0" Then

@@ -11,7 +11,7 @@ Partial Public Class x5AL
         Dim o1 As Object = New Object
         Dim o As Object = New cEmpresa
         Dim o2 As Object = New Object
-        Dim o3 As Object = New x5CS
+        Dim o3 As Object = New cPlanCuentas
         o1 = o.nGet(1)
         ' A company number of 0 skips the company defaults, but the tax records below are still
         ' processed.
@@ -44,7 +44,7 @@ Partial Public Class x5AL
         End If
 
         Dim Dim2 As Object = New Object
-        Dim Dim1 As Object = New x5AO
+        Dim Dim1 As Object = New cParametros
 
         ' Covers four records, 3, 4, 5 and 6. Records with CodAFIP = 0 keep their accounts
         ' untouched.

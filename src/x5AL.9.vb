@@ -229,7 +229,7 @@ Partial Public Class x5AL
 
     Private Sub g1W2Rc(ByVal cNombre As String)
         Dim RsGtSt As Object = New Object()
-        Dim Gp As Object = New x5AO()
+        Dim Gp As Object = New cParametros()
         Dim bVisible As Boolean = False
 
         RsGtSt = Gp.nGetParam(43)
