@@ -93,7 +93,7 @@ Public Module DesData
         End Function
     End Class
 
-    ' Lists of the combos filled by Yd1p3K2.c6MAy7m.
+    ' Lists of the combos filled by frmABM.LlenarCombo.
     Public Class dsCombos
         Private Shared Function Lista(sql As String, ParamArray valores() As Object) As DataSet
             Return Tabla(LANNOVIA_CONEX.Consulta(sql, valores))

@@ -86,7 +86,7 @@ Public Class LANNOVIA_CONEX
     ''' <summary>Registers every screen class of the program in the forms table.</summary>
     Public Sub nTabFormAUTO()
         For Each t In Assembly.GetExecutingAssembly().GetTypes()
-            If t.IsSubclassOf(GetType(Yd1p3K2)) AndAlso
+            If t.IsSubclassOf(GetType(frmABM)) AndAlso
                CInt(Escalar("SELECT COUNT(*) FROM Formularios WHERE Clase = @p0", t.Name)) = 0 Then
                 Ejecuta("INSERT INTO Formularios (Id, Clase, NomForm, formref) SELECT COALESCE(MAX(Id), 0) + 1, @p0, @p0, 0 FROM Formularios", t.Name)
             End If

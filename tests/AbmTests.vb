@@ -4,7 +4,7 @@ Public Class AbmTests
 
     Private ReadOnly w As x5AL = Inicia("999", "999")
 
-    Private Function Abre() As Yd1p3K2
+    Private Function Abre() As frmABM
         Item(w, "butCondVenta").PerformClick()
         Return w.MdiChildren.Last
     End Function
@@ -15,9 +15,9 @@ Public Class AbmTests
         Assert.Equal("Condiciones de Venta", f.Text)
         Assert.Equal(3, Campo(f, "GridView1").RowCount)
         Assert.Equal("Filas: 3", Campo(f, "GridView1").FooterLabel.Text)
-        Assert.Same(Campo(f, "xPage2"), f.t6Z4Mkr("Descripcion").Parent)
-        Assert.Same(Campo(f, "xPage3"), f.t6Z4Mkr("Observaciones").Parent)
-        Assert.Equal(50, f.t6Z4Mkr("Descripcion").Properties.MaxLength)
+        Assert.Same(Campo(f, "xPage2"), f.BuscaControl("Descripcion").Parent)
+        Assert.Same(Campo(f, "xPage3"), f.BuscaControl("Observaciones").Parent)
+        Assert.Equal(50, f.BuscaControl("Descripcion").Properties.MaxLength)
         Assert.True(Campo(f, "xPage1").PageVisible)
         Assert.False(Campo(f, "xPage2").PageVisible)
     End Sub
@@ -27,9 +27,9 @@ Public Class AbmTests
         Dim f = Abre()
         Campo(f, "GridView1").FocusedRowHandle = 1
         CType(Campo(f, "butEditar"), Button).PerformClick()
-        Assert.Equal("CUENTA CORRIENTE 30 DIAS", f.t6Z4Mkr("Descripcion").EditValue)
-        Assert.True(f.t6Z4Mkr("Codigo").Properties.ReadOnly)
-        Assert.Equal("Factura a 30 días", f.t6Z4Mkr("Observaciones").EditValue)
+        Assert.Equal("CUENTA CORRIENTE 30 DIAS", f.BuscaControl("Descripcion").EditValue)
+        Assert.True(f.BuscaControl("Codigo").Properties.ReadOnly)
+        Assert.Equal("Factura a 30 días", f.BuscaControl("Observaciones").EditValue)
         Assert.Equal("Condiciones de Venta - MODIFICANDO REGISTRO", Campo(f, "lblTitulo").Text)
     End Sub
 
@@ -39,7 +39,7 @@ Public Class AbmTests
         Campo(f, "GridView1").FocusedRowHandle = 0
         f.ModificarRegistro(f, EventArgs.Empty)
         Assert.True(f.ValidaDatos())
-        f.t6Z4Mkr("Descripcion").EditValue = "   "
+        f.BuscaControl("Descripcion").EditValue = "   "
         Assert.False(f.ValidaDatos())
         Assert.Equal("Falta Ingresar Datos Obligatorios!.", Campo(f, "sMensajeERROR"))
     End Sub
@@ -60,8 +60,8 @@ Public Class AbmTests
         Dim f = Abre()
         Campo(f, "GridView1").FocusedRowHandle = 1
         CType(Campo(f, "butEditar"), Button).PerformClick()
-        CType(f.t6Z4Mkr("butSiguiente2"), Button).PerformClick()
-        f.t6Z4Mkr("Observaciones").EditValue = "Cambiada"
+        CType(f.BuscaControl("butSiguiente2"), Button).PerformClick()
+        f.BuscaControl("Observaciones").EditValue = "Cambiada"
         CType(Campo(f, "butAceptar3"), Button).PerformClick()
         f.Formulario_KeyDown(f, New KeyEventArgs(Keys.F2))
         Assert.Equal(0L, LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM CondVenta WHERE Observaciones = 'Cambiada'"))
@@ -107,12 +107,12 @@ Public Class AbmTests
     Public Sub LosCombosSeLlenanDesdeLaBase()
         Dim f = Abre()
         Dim combo As New DevExpress.XtraEditors.LookUpEdit With {.Name = "ptovta"}
-        Invoca(f, "c6MAy7m", combo, EventArgs.Empty, "", "", "", "", "", "")
+        Invoca(f, "LlenarCombo", combo, EventArgs.Empty, "", "", "", "", "", "")
         Dim dt As DataTable = combo.Properties.DataSource
         Assert.Equal(CLng(LANNOVIA_CONEX.Escalar("SELECT COUNT(*) FROM PtosVenta")) + 1, dt.Rows.Count)
         Assert.Equal("PtoVta", combo.Properties.ValueMember)
         combo.Name = "otro"
-        Invoca(f, "c6MAy7m", combo, EventArgs.Empty, "", "", "", "", "", "")
+        Invoca(f, "LlenarCombo", combo, EventArgs.Empty, "", "", "", "", "", "")
         Assert.Same(dt, combo.Properties.DataSource)
     End Sub
 

@@ -1,9 +1,9 @@
-Imports d3E5Yc.clF9Funciones
+Imports d3E5Yc.FuncionesAbm
 Imports d3E5Yc.DesData
-Imports d3E5Yc.Yd1p3K1
+Imports d3E5Yc.Dialogos
 Imports d3E5Yc.ADOTiposDTS
 
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
     Protected eGLOEmpresa = New Object
     Protected nFORMEmp As Int32 = 0
     Protected nFORMNro As Int32 = 0
@@ -34,7 +34,7 @@ Partial Public Class Yd1p3K2
 
     Protected Const eTotGridSUM As Int32 = 0
     Protected Const eTotGridCOUNT As Int32 = 1
-    Protected eTotGRIDLista As New List(Of m0MA)
+    Protected eTotGRIDLista As New List(Of TotalGrilla)
     Private _xDT As Object
 
 
@@ -67,7 +67,7 @@ Partial Public Class Yd1p3K2
     Protected bAdjuntos As Boolean = True
     Protected bFocusGrilla As Boolean = True
     Private cSkin As String = String.Empty
-    Private enmpao As Object
+    Private oFormActual As Object
 
 
     Private Property xDT(What As Integer) As Object
@@ -133,7 +133,7 @@ Partial Public Class Yd1p3K2
             If e.KeyValue = Keys.F2 Then
                 ' F2 accepts only while an editing page is showing, the licence flag is set and
                 ' the accept button is enabled.
-                If MyGlobal.Licencia = True Then If butAceptar.Enabled = True Then w1BYo9y(Me, EventArgs.Empty)
+                If MyGlobal.Licencia = True Then If butAceptar.Enabled = True Then AceptarRegistro(Me, EventArgs.Empty)
 
             End If
 
@@ -161,7 +161,7 @@ Partial Public Class Yd1p3K2
         End If
 
         ' F5 refreshes whichever page is showing.
-        If e.KeyValue = Keys.F5 Then Rw85YkG(Me, EventArgs.Empty)
+        If e.KeyValue = Keys.F5 Then RefrescarDatos(Me, EventArgs.Empty)
 
     End Sub
     Public Overridable Sub Formulario_Load(sender As Object, e As EventArgs)
@@ -174,7 +174,7 @@ Partial Public Class Yd1p3K2
         Dim xControl
         xControl = Nothing
 
-        Bz6y4ZM()
+        ArmaFormulario()
 
         ' Not every control has ButtonStyle, so the late-bound call can throw. TabStop is set
         ' first, so it stays False even when that happens.
@@ -214,9 +214,9 @@ Partial Public Class Yd1p3K2
         eGLOEmpresa = xClass.nGet(1)
 
         ' The grid loads with empty filter arguments.
-        If bCargarGrilla Then f9L2EkB("", "", "", bSelectDual)
+        If bCargarGrilla Then CargarGrilla("", "", "", bSelectDual)
 
-        If enmpao.Modal Then
+        If oFormActual.Modal Then
             If bFormuModal Then
                 ' Only the first modal form seeds the size, from the global window size less 30
                 ' and 100. Each modal then takes 10 off each side, so a winWidth of 1024 gives 984
@@ -231,12 +231,12 @@ Partial Public Class Yd1p3K2
 
             Else
                 ' A non-cascading modal form fills the screen instead of taking the offset.
-                enmpao.WindowState = FormWindowState.Maximized
+                oFormActual.WindowState = FormWindowState.Maximized
 
             End If
         End If
 
-        o9G7Myz()
+        ConfiguraFormCargado()
 
         ' The grid is read-only after loading, so records are changed only through the editing
         ' pages.

@@ -1,4 +1,4 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
 #Region "*** fields ***"
 
@@ -8,7 +8,7 @@ Partial Public Class Yd1p3K2
     ''' Returns the first control with this name, searching page 1, then page 2, then page 3.
     ''' Returns Nothing if no page has it.
     ''' </summary>
-    Public Overridable Function t6Z4Mkr(nombreControl As Object) As Object
+    Public Overridable Function BuscaControl(nombreControl As Object) As Object
 
         Dim x1, x2, x3 As Object
         Dim y1 As Object
@@ -255,7 +255,7 @@ Partial Public Class Yd1p3K2
         Return o
     End Function
 
-    Public Overridable Sub Hy1r2QT(sender As Object, e As EventArgs)
+    Public Overridable Sub GridView1_DoubleClick(sender As Object, e As EventArgs)
         Dim dgInstrucciones As Object = GridView1
         ' With no rows selected the upper bound is -1, which gives an empty array; m(0) then
         ' throws inside the Try below and the handler ends without opening anything.

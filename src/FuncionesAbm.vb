@@ -1,5 +1,5 @@
 ' Helpers of the data-entry base form.
-Public Module clF9Funciones
+Public Module FuncionesAbm
     ' Puts an empty first row in a combo's list, so no value can be chosen.
     Public Sub LlenarConRegVacio(ByVal dt As DataTable)
         Dim r = dt.NewRow()

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
     Public Overridable Sub ControlFoco(ByVal sender As Object, ByVal e As System.EventArgs)
 
@@ -100,7 +100,7 @@ Partial Public Class Yd1p3K2
                 Select Case oData("TipoControl")
                     Case "TEXTB"
                         If oData("isreq") = 1 Then
-                            With t6Z4Mkr(oData("campo"))
+                            With BuscaControl(oData("campo"))
                                 ' Text fields are trimmed before the check, so a field holding
                                 ' only spaces counts as empty; combos are not trimmed.
                                 .Text = .Text.Trim
@@ -115,7 +115,7 @@ Partial Public Class Yd1p3K2
                     Case "RADIO"
                     Case "COMBO"
                         If oData("isreq") = 1 Then
-                            With t6Z4Mkr(oData("campo"))
+                            With BuscaControl(oData("campo"))
                                 If (.Text.Length = 0 Or Convert.ToString(.EditValue).Length = 0) Then
                                     sMensajeERROR = "Falta Ingresar Datos Obligatorios!." : ValidaDatos = False : .Focus()
                                 End If
@@ -274,7 +274,7 @@ Partial Public Class Yd1p3K2
     Private Overloads Sub Form_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ' Integer division centres the title, e.g. width 800 and label 200 give 400 - 100 = 300.
-        lblTitulo.Left = ((enmpao.ClientSize.Width) \ 2) - (lblTitulo.Width \ 2)
+        lblTitulo.Left = ((oFormActual.ClientSize.Width) \ 2) - (lblTitulo.Width \ 2)
 
     End Sub
 

@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
-    Protected Sub c6MAy7m(ByVal ctl As Object,
+    Protected Sub LlenarCombo(ByVal ctl As Object,
                           ByVal e As EventArgs,
                           ByVal parametro1 As String,
                           ByVal modulo As String,
@@ -163,10 +163,10 @@ Partial Public Class Yd1p3K2
     End Sub
 
     ''' <summary>
-    ''' Focus handler: read-only controls are handed to Go2HomeFilter15 and never get the focus
+    ''' Focus handler: read-only controls are handed to PintaControl and never get the focus
     ''' color; editable ones are highlighted.
     ''' </summary>
-    Public Overridable Sub Xm28Yrn(ByVal ctl As Object, ByVal e As EventArgs)
+    Public Overridable Sub Combo_Enter(ByVal ctl As Object, ByVal e As EventArgs)
 
         Dim sender As String = ctl.name
         Dim x As Object = Nothing

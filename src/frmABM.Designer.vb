@@ -1,11 +1,11 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
     Inherits System.Windows.Forms.Form
 
     ' The screen's number, title and the connected user's access come from the forms table by the
     ' class name; the account form number is NroCue, or the form's own number when it has none.
     Public Sub New()
         InitializeComponent()
-        enmpao = Me
+        oFormActual = Me
         Name = Me.GetType().Name
         Dim oForms As New dsFormulario
         Dim oForm = oForms.nGet(0, Name)
@@ -166,7 +166,7 @@ Partial Public Class Yd1p3K2
             aBotones(i).Text = aTextos(i)
         Next
         '
-        'Yd1p3K2
+        'frmABM
         '
         Me.ClientSize = New System.Drawing.Size(820, 520)
         Me.Controls.Add(Me.xTab01)
@@ -187,18 +187,18 @@ Partial Public Class Yd1p3K2
         AddHandler Me.KeyPress, AddressOf Formulario_KeyPress
         AddHandler Me.FormClosing, AddressOf CierraForm
         AddHandler Me.Resize, AddressOf Form_Resize
-        AddHandler Me.GridView1.DoubleClick, AddressOf Hy1r2QT
+        AddHandler Me.GridView1.DoubleClick, AddressOf GridView1_DoubleClick
         AddHandler Me.GridView1.KeyDown, AddressOf ShortCutsAbm_General
         AddHandler Me.gDatos.Paint, AddressOf cmdAccesoGrid_Paint
         AddHandler Me.butAgregar.Click, AddressOf AgregarRegistro
         AddHandler Me.butEditar.Click, AddressOf ModificarRegistro
         AddHandler Me.butBorrar.Click, AddressOf EliminarRegistro
         AddHandler Me.butExportar.Click, AddressOf ShowMenu1
-        AddHandler Me.butRefrescar.Click, AddressOf Rw85YkG
-        AddHandler Me.butImprimir.Click, AddressOf Id2IdClick
+        AddHandler Me.butRefrescar.Click, AddressOf RefrescarDatos
+        AddHandler Me.butImprimir.Click, AddressOf ImprimirFormulario
         AddHandler Me.butOpcionVistas.Click, AddressOf MuestraMenuVista
-        AddHandler Me.butAceptar.Click, AddressOf w1BYo9y
-        AddHandler Me.butAceptar3.Click, AddressOf w1BYo9y
+        AddHandler Me.butAceptar.Click, AddressOf AceptarRegistro
+        AddHandler Me.butAceptar3.Click, AddressOf AceptarRegistro
         AddHandler Me.butCancelar.Click, AddressOf CancelarRegistro
         AddHandler Me.butCancelar3.Click, AddressOf CancelarRegistro
     End Sub
@@ -216,7 +216,7 @@ Partial Public Class Yd1p3K2
     Friend WithEvents butExportar As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents butRefrescar As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents butImprimir As DevExpress.XtraEditors.SimpleButton
-    ' Public: the form reaches it through its late-bound self (enmpao).
+    ' Public: the form reaches it through its late-bound self (oFormActual).
     Public WithEvents butOpcionVistas As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents butGrillaSeleccionable As DevExpress.XtraEditors.SimpleButton
     Friend WithEvents chkGlobalDual As DevExpress.XtraEditors.CheckEdit

@@ -1,10 +1,10 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
     ' After the form loads: footer, record buttons, columns, selection, skin, saved view and list
     ' page; then the focus handlers of the fields built from the layout rows, the action of its
     ' buttons and the page buttons of MostrarFrames.
-    Public Overridable Sub o9G7Myz()
-        Wt2j3Z9()
+    Public Overridable Sub ConfiguraFormCargado()
+        GeneraFooter()
         t9WMs17(GridView1.RowCount)
         AjustarColumnasGrilla()
         ConfigurarMultiSelect()
@@ -12,47 +12,47 @@ Partial Public Class Yd1p3K2
         InitializaVistas()
         ConfiguraInicioForm()
         For Each dr As DataRow In dtControles.Rows
-            Dim ctl As Control = t6Z4Mkr(dr("campo"))
+            Dim ctl As Control = BuscaControl(dr("campo"))
             If ctl Is Nothing Then Continue For
             Select Case dr("TipoControl")
                 Case "TEXTB"
-                    AddHandler ctl.Enter, AddressOf Am98Tks
+                    AddHandler ctl.Enter, AddressOf Texto_Enter
                     AddHandler ctl.Enter, AddressOf Texto_GotFocus
-                    AddHandler ctl.Leave, AddressOf c8G5WbT
+                    AddHandler ctl.Leave, AddressOf Texto_Leave
                 Case "CHECK", "DATET"
-                    AddHandler ctl.Enter, AddressOf Li7j0K9
-                    AddHandler ctl.Leave, AddressOf Bd5a0FW
+                    AddHandler ctl.Enter, AddressOf CheckFecha_Enter
+                    AddHandler ctl.Leave, AddressOf CheckFecha_Leave
                 Case "COMBO"
-                    AddHandler ctl.Enter, AddressOf Xm28Yrn
+                    AddHandler ctl.Enter, AddressOf Combo_Enter
                     AddHandler ctl.Leave, AddressOf ControlFoco
                 Case "BUTON"
                     AddHandler ctl.Click, AddressOf AccionEvento
             End Select
         Next
         For Each cBoton In {"butSiguiente2", "butAnterior3"}
-            Dim b As Control = t6Z4Mkr(cBoton)
+            Dim b As Control = BuscaControl(cBoton)
             If b IsNot Nothing Then AddHandler b.Click, AddressOf Tab_SelChanged
         Next
     End Sub
 
     ' Loads the list with the screen's grid query; the filter arguments are for screens with their
     ' own query.
-    Public Overridable Sub f9L2EkB(ByVal cFiltro1 As String, ByVal cFiltro2 As String, ByVal cFiltro3 As String, ByVal bDual As Boolean)
+    Public Overridable Sub CargarGrilla(ByVal cFiltro1 As String, ByVal cFiltro2 As String, ByVal cFiltro3 As String, ByVal bDual As Boolean)
         If sQueryGrilla.Length > 0 Then gDatos.DataSource = LANNOVIA_CONEX.Consulta(sQueryGrilla)
         t9WMs17(GridView1.RowCount)
     End Sub
 
     ' F5 and the refresh button: reloads the list, or the record being modified.
-    Public Overridable Sub Rw85YkG(ByVal sender As Object, ByVal e As EventArgs)
+    Public Overridable Sub RefrescarDatos(ByVal sender As Object, ByVal e As EventArgs)
         If xPage1.PageVisible Then
-            f9L2EkB("", "", "", bSelectDual)
+            CargarGrilla("", "", "", bSelectDual)
         Else
             ConsultaSegunRequest("", "", "", bSelectDual)
         End If
     End Sub
 
     ' Accept: a record that passes ValidaDatos is saved, otherwise the reason is shown.
-    Public Overridable Sub w1BYo9y(ByVal sender As Object, ByVal e As EventArgs)
+    Public Overridable Sub AceptarRegistro(ByVal sender As Object, ByVal e As EventArgs)
         Aceptar_Click(If(ValidaDatos(), "0", sMensajeERROR))
     End Sub
 
@@ -60,7 +60,7 @@ Partial Public Class Yd1p3K2
     ' record shows its own values.
     Public Overridable Sub ConfiguraInicialesControles()
         For Each dr As DataRow In dtControles.Select("isclave = 1 AND isreadonly <> 1")
-            Dim ctl = t6Z4Mkr(dr("campo"))
+            Dim ctl = BuscaControl(dr("campo"))
             If EsCampo(dr) AndAlso ctl IsNot Nothing Then ctl.Properties.ReadOnly = (nRequest = 2) : PintaControl(ctl)
         Next
         ConsultaSegunRequest("", "", "", bSelectDual)
@@ -71,7 +71,7 @@ Partial Public Class Yd1p3K2
         Dim oFila = Funciones.DevuelveFila(gDatos)
         If nRequest <> 2 OrElse oFila Is Nothing Then Exit Sub
         For Each dr As DataRow In dtControles.Rows
-            Dim ctl = t6Z4Mkr(dr("campo"))
+            Dim ctl = BuscaControl(dr("campo"))
             If EsCampo(dr) AndAlso ctl IsNot Nothing AndAlso oFila.Row.Table.Columns.Contains(dr("campo")) Then ctl.EditValue = oFila(dr("campo"))
         Next
     End Sub
@@ -86,7 +86,7 @@ Partial Public Class Yd1p3K2
         Dim d As New Dictionary(Of String, Object)
         For Each dr As DataRow In dtControles.Rows
             If Not EsCampo(dr) Then Continue For
-            Dim v = t6Z4Mkr(dr("campo")).EditValue
+            Dim v = BuscaControl(dr("campo")).EditValue
             d(dr("campo").ToString) = If(v Is Nothing OrElse v.ToString = "", DBNull.Value, v)
         Next
         Return d
@@ -97,7 +97,7 @@ Partial Public Class Yd1p3K2
         Dim d = CamposFicha()
         LANNOVIA_CONEX.Ejecuta("INSERT INTO " & New dsFormulario().nTablaABM(nFORMNro) & " (" & String.Join(", ", d.Keys) & ") VALUES (" &
                                String.Join(", ", d.Keys.Select(Function(k, i) "@p" & i)) & ")", d.Values.ToArray)
-        f9L2EkB(cFiltro1, cFiltro2, cFiltro3, bDual)
+        CargarGrilla(cFiltro1, cFiltro2, cFiltro3, bDual)
     End Sub
 
     ' Saves the data pages over the record focused in the list, found by its key fields.
@@ -112,7 +112,7 @@ Partial Public Class Yd1p3K2
         Next
         LANNOVIA_CONEX.Ejecuta("UPDATE " & New dsFormulario().nTablaABM(nFORMNro) & " SET " & String.Join(", ", d.Keys.Select(Function(k, i) k & " = @p" & i)) &
                                " WHERE " & String.Join(" AND ", cClave), valores.ToArray)
-        f9L2EkB("", "", "", bSelectDual)
+        CargarGrilla("", "", "", bSelectDual)
     End Sub
 
     ' Record count of the list, shown under it.
@@ -127,7 +127,7 @@ Partial Public Class Yd1p3K2
     End Sub
 
     ' Ctrl+P and the print button: print preview of the form as it shows.
-    Public Overridable Sub Id2IdClick(ByVal sender As Object, ByVal e As EventArgs)
+    Public Overridable Sub ImprimirFormulario(ByVal sender As Object, ByVal e As EventArgs)
         Try
             Using bmp As New Bitmap(Width, Height), doc As New System.Drawing.Printing.PrintDocument, dlg As New PrintPreviewDialog With {.Document = doc}
                 DrawToBitmap(bmp, New Rectangle(0, 0, Width, Height))
@@ -148,16 +148,16 @@ Partial Public Class Yd1p3K2
     End Sub
 
     ' Action of the buttons built from the layout rows, for the screens to give.
-    Public Overridable Sub Pr61Jwt()
+    Public Overridable Sub AccionBoton()
     End Sub
 
     ' Saved grid view of this form for the connected user: fxVistaFicha finds it (Id 0 when none was
-    ' saved), b9E7Gxi makes it when missing so a view can be saved.
+    ' saved), fxVistaFichaCrear makes it when missing so a view can be saved.
     Private Function fxVistaFicha() As Object
         Return New dsVistas().nObtieneCabecera(nIdVistaForm, MyGlobal.UserConnected, False)
     End Function
 
-    Private Function b9E7Gxi() As Object
+    Private Function fxVistaFichaCrear() As Object
         Return New dsVistas().nObtieneCabecera(nIdVistaForm, MyGlobal.UserConnected, True)
     End Function
 End Class

@@ -1,14 +1,14 @@
 Imports System.Data.SqlClient
 
 
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
 #Region "Declarations"
 #End Region
 
 #Region "Methods"
 #Region "Public"
-    Private Sub c3CNw1j(ByVal leftPos As String, ByVal topPos As String, ByVal fieldName As String, ByVal caption As String, ByVal bold As Short, ByVal labelName As String, ByVal pageNo As Integer)
+    Private Sub AgregaEtiqueta(ByVal leftPos As String, ByVal topPos As String, ByVal fieldName As String, ByVal caption As String, ByVal bold As Short, ByVal labelName As String, ByVal pageNo As Integer)
 
         ' An empty caption adds no label at all.
         If (caption.Length > 0) Then
@@ -40,11 +40,11 @@ Partial Public Class Yd1p3K2
         End If
     End Sub
 
-    Public Overridable Sub Am98Tks(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub Texto_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim controlName As String = sender.name
         Dim editor As Object = sender
 
-        ' Read-only editors go to r2G8Yqj and never get the focus colour.
+        ' Read-only editors go to PintaControl and never get the focus colour.
         If editor.Properties.ReadOnly = True Then
             PintaControl(editor)
             Exit Sub
@@ -52,7 +52,7 @@ Partial Public Class Yd1p3K2
         editor.BackColor = MyGlobal.ColorFocus
     End Sub
 
-    Public Overridable Sub c8G5WbT(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub Texto_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim controlName As String = sender.name
         Dim editor As Object = sender
 
@@ -63,7 +63,7 @@ Partial Public Class Yd1p3K2
         End If
     End Sub
 
-    Public Overridable Sub Li7j0K9(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub CheckFecha_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim controlName As String = sender.name
         Dim editor As Object = sender
 
@@ -74,7 +74,7 @@ Partial Public Class Yd1p3K2
         editor.BackColor = MyGlobal.ColorFocus
     End Sub
 
-    Public Overridable Sub Bd5a0FW(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub CheckFecha_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim controlName As String = sender.name
         Dim editor As Object = sender
 
@@ -84,7 +84,7 @@ Partial Public Class Yd1p3K2
         End If
     End Sub
 
-    Public Overridable Sub j4CRf01(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub Combo_FiltroContiene(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim controlName As String = sender.name
         Dim editor As Object = Nothing
         Try

@@ -1,4 +1,4 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 #Region " Variables Miembro "
 #End Region
 #Region " Metodos "
@@ -25,7 +25,7 @@ Partial Public Class Yd1p3K2
                         Case "TEXTB"
                             ' ctl is late bound, so a lookup result without these members throws.
                             ' The outer Catch reports it and the loop moves on to the next row.
-                            Dim ctl As Object = t6Z4Mkr(dr("campo"))
+                            Dim ctl As Object = BuscaControl(dr("campo"))
                             With ctl
                                 .Enabled = True
                                 .Properties.ReadOnly = False
@@ -56,7 +56,7 @@ Partial Public Class Yd1p3K2
                                 End If
                             End With
                         Case "CHECK"
-                            Dim ctl As Object = t6Z4Mkr(dr("campo"))
+                            Dim ctl As Object = BuscaControl(dr("campo"))
                             With ctl
                                 .Enabled = True
                                 .Properties.ReadOnly = False
@@ -84,7 +84,7 @@ Partial Public Class Yd1p3K2
                         ' left untouched.
                         Case "RADIO"
                         Case "COMBO"
-                            Dim ctl As Object = t6Z4Mkr(dr("campo"))
+                            Dim ctl As Object = BuscaControl(dr("campo"))
                             With ctl
                                 .Enabled = True
                                 .Properties.ReadOnly = False
@@ -112,7 +112,7 @@ Partial Public Class Yd1p3K2
                         Case "MASKE"
                         Case "TBDEC"
                         Case "DATET"
-                            Dim ctl As Object = t6Z4Mkr(dr("campo"))
+                            Dim ctl As Object = BuscaControl(dr("campo"))
                             With ctl
                                 .Enabled = True
                                 .Properties.ReadOnly = False

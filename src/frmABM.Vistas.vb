@@ -1,4 +1,4 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
     ''' <summary>
     ''' Columns with no saved row are stored hidden at their current position, with OrdenInicial
@@ -68,7 +68,7 @@ Partial Public Class Yd1p3K2
             Dim cabecera As Object = New Object()
             Dim cuerpo As Object = New Object()
             Dim datos As Object = New dsVistas()
-            cabecera = b9E7Gxi()
+            cabecera = fxVistaFichaCrear()
 
             Dim columnas As New List(Of Object)()
             ' A header Id of 0 yields no rows, and then nothing is compared or stored.
@@ -113,7 +113,7 @@ Partial Public Class Yd1p3K2
     End Sub
 
     Private Sub AccionEvento(sender As Object, e As EventArgs)
-        Pr61Jwt()
+        AccionBoton()
     End Sub
 
     Private Function ObtieneValorLlaveForm(ByVal texto1 As String, ByVal texto2 As String, ByVal texto3 As String, ByVal valor1 As Integer, ByVal valor2 As Integer, ByVal valor3 As Integer) As Integer
@@ -230,7 +230,7 @@ Partial Public Class Yd1p3K2
                 Dim cuerpo As Object = New Object()
                 Dim datos As Object = New dsVistas()
 
-                cabecera = b9E7Gxi()
+                cabecera = fxVistaFichaCrear()
 
                 Dim columnas As New List(Of Object)()
                 columnas = datos.nObtieneCuerpoVista(cabecera.Id)

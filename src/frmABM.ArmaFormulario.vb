@@ -1,5 +1,5 @@
-Partial Public Class Yd1p3K2
-    Public Sub Bz6y4ZM()
+Partial Public Class frmABM
+    Public Sub ArmaFormulario()
 
         Dim loader = New dsFormulario
         Dim dsControles As New DataSet
@@ -49,7 +49,7 @@ Partial Public Class Yd1p3K2
         Dim iPage As Integer = 0
         For Each dr As DataRow In dtControles.Rows
             Try
-                ' Runs only for the first row. It reads the form name once and fills enmpao only
+                ' Runs only for the first row. It reads the form name once and fills oFormActual only
                 ' when it is still empty.
                 If entro = False Then
                     entro = True
@@ -57,8 +57,8 @@ Partial Public Class Yd1p3K2
 
                     Dim VarNombreForm As New dsFormulario
                     dReg = VarNombreForm.nGet(nFORMNro)
-                    If enmpao.Text.Length = 0 Then
-                        enmpao.Text = dReg.nomform
+                    If oFormActual.Text.Length = 0 Then
+                        oFormActual.Text = dReg.nomform
                     End If
                     sFormNAME = dReg.name
                 End If
@@ -81,7 +81,7 @@ Partial Public Class Yd1p3K2
                 Select Case dr("TipoControl")
                     Case "LABEL"
                         bRadGrupo = False
-                        c3CNw1j(dr("posleft"), nPostAux, dr("orden"), dr("label"), "0", dr("campo"), iPage)
+                        AgregaEtiqueta(dr("posleft"), nPostAux, dr("orden"), dr("label"), "0", dr("campo"), iPage)
                     Case "TEXTB"
                         bRadGrupo = False
                         Dim TextBox = New DevExpress.XtraEditors.TextEdit
@@ -151,7 +151,7 @@ Partial Public Class Yd1p3K2
                         End Select
 
                         ' The If has no body. Its only effect is that a value which can't be
-                        ' compared with 1 is replaced by "0" before it is passed to c3CNw1j.
+                        ' compared with 1 is replaced by "0" before it is passed to AgregaEtiqueta.
                         Try
                             If dr("isreq") = 1 Then
                             End If
@@ -188,7 +188,7 @@ Partial Public Class Yd1p3K2
                                 xPage3.Controls.Add(TextBox)
                         End Select
 
-                        c3CNw1j(dr("leftlabel"), nPostAux + nRadValor, dr("orden"), dr("label"), dr("isreq"), "", iPage)
+                        AgregaEtiqueta(dr("leftlabel"), nPostAux + nRadValor, dr("orden"), dr("label"), dr("isreq"), "", iPage)
 
                     Case "CHECK"
                         bRadGrupo = False
@@ -228,7 +228,7 @@ Partial Public Class Yd1p3K2
                                 xPage3.Controls.Add(Check)
                         End Select
 
-                        c3CNw1j(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
+                        AgregaEtiqueta(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
 
                     Case "DATET"
                         bRadGrupo = False
@@ -270,7 +270,7 @@ Partial Public Class Yd1p3K2
                                 xPage3.Controls.Add(DateTimePicker)
                         End Select
 
-                        c3CNw1j(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
+                        AgregaEtiqueta(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
 
                     Case "COMBO"
                         bRadGrupo = False
@@ -328,7 +328,7 @@ Partial Public Class Yd1p3K2
                                 xPage3.Controls.Add(CheckGrilla)
                         End Select
 
-                        c3CNw1j(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
+                        AgregaEtiqueta(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
 
                     Case "BUTON"
                         bRadGrupo = False

@@ -1,6 +1,6 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
-    Public Overridable Sub Wt2j3Z9()
+    Public Overridable Sub GeneraFooter()
         If bGeneraFooter AndAlso bTotGrid Then
             Try
                 GridView1.Columns(1).Summary.Add(DevExpress.Data.SummaryItemType.Count, "", "Filas: {0}")
@@ -11,7 +11,7 @@ Partial Public Class Yd1p3K2
             Catch ex As Exception
                 bGeneraFooter = True
             End Try
-            For Each oTotal As m0MA In eTotGRIDLista
+            For Each oTotal As TotalGrilla In eTotGRIDLista
                 ' Each total has its own Try, so a bad column index or mask drops only that total.
                 Try
                     ' TipoTotal 0 adds a sum and 1 a count; other values add nothing but still

@@ -1,4 +1,4 @@
-Partial Public Class Yd1p3K2
+Partial Public Class frmABM
 
     Public Overridable Sub ShortCutsAbm_General(sender As Object, e As System.Windows.Forms.KeyEventArgs)
         Dim gvDatos As Object = GridView1
@@ -45,7 +45,7 @@ Partial Public Class Yd1p3K2
                         Try
                             If Not dtRows(0) Is Nothing Then
                                 If gDatos.Views(0).RowCount > 0 Then
-                                    Call Id2IdClick(Me, EventArgs.Empty)
+                                    Call ImprimirFormulario(Me, EventArgs.Empty)
                                 End If
                             End If
                         Catch ex As Exception
@@ -107,7 +107,7 @@ Partial Public Class Yd1p3K2
 
         ' Only for a modal form flagged bFormuModal that really closes. This lowers the shared modal
         ' count by one and adds this form's nW and nH to the shared start size.
-        If enmpao.Modal = True And e.Cancel = False Then
+        If oFormActual.Modal = True And e.Cancel = False Then
             If bFormuModal Then
                 nNroModal = nNroModal - 1
                 nIniW = nIniW + nW
@@ -175,12 +175,12 @@ Partial Public Class Yd1p3K2
         ' Without view redefinition the view button is only disabled. bInicializaVistas keeps the
         ' loading below to once per instance.
         If bRedefineVistas = False Then
-            enmpao.butOpcionVistas.Enabled = False
+            oFormActual.butOpcionVistas.Enabled = False
         Else
             Dim bEsVistaFicha As Boolean = False
             If bInicializaVistas = False Then
                 bInicializaVistas = True
-                nIdVistaForm = ObtieneValorLlaveForm(enmpao.Name, sFormNAME, "", Me.nFORMEmp, 0, 0)
+                nIdVistaForm = ObtieneValorLlaveForm(oFormActual.Name, sFormNAME, "", Me.nFORMEmp, 0, 0)
                 Dim sCodigoVista As String = "0"
                 Dim loVistaFicha As New Object
                 Dim loVistaGrid As New Object
@@ -190,7 +190,7 @@ Partial Public Class Yd1p3K2
                 ' loads.
                 If sCodigoVista = "0" And loVistaFicha.Id <> 0 Then
                     Call AplicaVistaGuardada(loVistaFicha.Id, bEsVistaFicha, loVistaFicha.IdForm)
-                    ' bEsVistaFicha can only be True here if sbCargaVista set it. The same view is
+                    ' bEsVistaFicha can only be True here if AplicaVistaGuardada set it. The same view is
                     ' then loaded again with it False.
                     If bEsVistaFicha = True Then
                         bEsVistaFicha = False

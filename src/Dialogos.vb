@@ -1,5 +1,5 @@
 ' Dialog of the data-entry base form.
-Public Module Yd1p3K1
+Public Module Dialogos
     ' Question with a title, a message and buttons; Mostrar gives back the pressed button's text.
     Public Class frmMensaje
         Inherits Form
