@@ -82,7 +82,7 @@ Partial Public Class x5AL
         If MyGlobal.UserConnected <> 999 And MyGlobal.UserConnected <> 0 Then
 
             Dim bEncontro As Boolean = False
-            Dim jRetorno As New Object
+            Dim jRetorno As Object
             jRetorno = lAccesos.Where(Function(p) p.IdForm = 20007).FirstOrDefault
             If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
                 bEncontro = True

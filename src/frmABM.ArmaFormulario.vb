@@ -2,7 +2,7 @@ Partial Public Class frmABM
     Public Sub ArmaFormulario()
 
         Dim loader = New dsFormulario
-        Dim dsControles As New DataSet
+        Dim dsControles As DataSet
         Dim nPostAux As Integer
         Dim nPostPart As Integer
 
@@ -43,7 +43,6 @@ Partial Public Class frmABM
         dtControles = dv.ToTable
 
         Dim entro = False
-        Dim ActualControl As New Object
 
         '  CREACION DE CONTROLES *************************
         Dim iPage As Integer = 0
@@ -53,7 +52,7 @@ Partial Public Class frmABM
                 ' when it is still empty.
                 If entro = False Then
                     entro = True
-                    Dim dReg = New Object
+                    Dim dReg As Object
 
                     Dim VarNombreForm As New dsFormulario
                     dReg = VarNombreForm.nGet(nFORMNro)

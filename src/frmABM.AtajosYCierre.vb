@@ -182,9 +182,7 @@ Partial Public Class frmABM
                 bInicializaVistas = True
                 nIdVistaForm = ObtieneValorLlaveForm(oFormActual.Name, sFormNAME, "", Me.nFORMEmp, 0, 0)
                 Dim sCodigoVista As String = "0"
-                Dim loVistaFicha As New Object
-                Dim loVistaGrid As New Object
-                Dim loVistaActual As New Object
+                Dim loVistaFicha As Object
                 loVistaFicha = fxVistaFicha()
                 ' sCodigoVista is always "0" here, so loVistaFicha.Id alone decides whether a view
                 ' loads.

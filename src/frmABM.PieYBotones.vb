@@ -14,12 +14,12 @@ Partial Public Class frmABM
             For Each oTotal As TotalGrilla In eTotGRIDLista
                 ' Each total has its own Try, so a bad column index or mask drops only that total.
                 Try
-                    ' TipoTotal 0 adds a sum and 1 a count; other values add nothing but still
-                    ' turn the footer on.
+                    ' TipoTotal eTotGridSUM adds a sum and eTotGridCOUNT a count; other values add
+                    ' nothing but still turn the footer on.
                     Select Case oTotal.TipoTotal
-                        Case 0
+                        Case eTotGridSUM
                             GridView1.Columns(oTotal.Columna).Summary.Add(DevExpress.Data.SummaryItemType.Sum, "", oTotal.Mascara)
-                        Case 1
+                        Case eTotGridCOUNT
                             GridView1.Columns(oTotal.Columna).Summary.Add(DevExpress.Data.SummaryItemType.Count, "", oTotal.Mascara)
                     End Select
                     If GridView1.OptionsView.ShowFooter = False Then

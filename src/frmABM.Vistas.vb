@@ -6,14 +6,14 @@ Partial Public Class frmABM
     ''' </summary>
     Private Sub AplicaVistaGuardada(ByVal idCabecera As Long, ByRef hayColumnasNuevas As Boolean, ByVal idFormulario As Long)
         Dim resultado As String = "0"
-        Dim cuerpo As Object = New Object()
+        Dim cuerpo As Object
         Dim datos As Object = New dsVistas()
         ' An empty grid clears bInicializaVistas, so GuardaVista will not store anything for it.
         If GridView1.Columns.Count = 0 Then
             bInicializaVistas = False
         End If
 
-        Dim cuerpoVista As New List(Of Object)()
+        Dim cuerpoVista As List(Of Object)
         ' The saved rows are read before any inserts, so columns added below are not in this list
         ' and stay hidden by the next loop.
         cuerpoVista = datos.nObtieneCuerpoVista(idCabecera)
@@ -65,8 +65,8 @@ Partial Public Class frmABM
         If bInicializaVistas Then
             bInicializaVistas = False
             Dim resultado As String = "0"
-            Dim cabecera As Object = New Object()
-            Dim cuerpo As Object = New Object()
+            Dim cabecera As Object
+            Dim cuerpo As Object
             Dim datos As Object = New dsVistas()
             cabecera = fxVistaFichaCrear()
 
@@ -137,7 +137,7 @@ Partial Public Class frmABM
 
         For Each columna In columnas
 
-            Dim guardado As Object = New Object()
+            Dim guardado As Object
             guardado = cuerpoGuardado.Where(Function(s) s.Columna = columna.Columna).FirstOrDefault()
 
             If Not IsNothing(guardado) Then
@@ -226,13 +226,13 @@ Partial Public Class frmABM
             mb = Nothing
 
             If btn = "Si" Then
-                Dim cabecera As Object = New Object()
-                Dim cuerpo As Object = New Object()
+                Dim cabecera As Object
+                Dim cuerpo As Object
                 Dim datos As Object = New dsVistas()
 
                 cabecera = fxVistaFichaCrear()
 
-                Dim columnas As New List(Of Object)()
+                Dim columnas As List(Of Object)
                 columnas = datos.nObtieneCuerpoVista(cabecera.Id)
                 Dim contador As Integer = 0
                 For Each c In GridView1.Columns

@@ -29,18 +29,17 @@ Partial Public Class x5AL
         End If
         ' PASO 2 /////////////////////////////////////////////////////////////////////////////
         'Actualizo Parametros Generales
-        Dim paramGeneral As Object = New d3E5Yc.cParamGeneral
+        Dim paramGeneral As Object
         Dim paramGeneralCtl As Object = New d3E5Yc.cMaestros
 
         ' When GenData is already True, the routine does nothing beyond the optional imports
         ' above.
         paramGeneral = paramGeneralCtl.nGet(1)
         If Not paramGeneral.GenData Then
-            Dim paramSinUso As Object = New d3E5Yc.cParamGeneral
-            Dim planCuentasCtl As Object = New d3E5Yc.cMaestros
+            Dim maestrosCtl As Object = New d3E5Yc.cMaestros
             ' When this count is above zero, nothing below is seeded; the flag is only set and
             ' saved, so later runs skip the defaults for good.
-            cantidad = planCuentasCtl.nCountSinParam
+            cantidad = maestrosCtl.nCountSinParam
             If cantidad > 0 Then
                 'ya hay cuentas en el plan
                 paramGeneral.GenData = True
@@ -49,7 +48,7 @@ Partial Public Class x5AL
                 'esta en blanco el plan
                 ' Si todavía no hay importación realizada
                 Dim cuentasCtl As Object = New d3E5Yc.cPlanCuentas
-                Dim listaCuentas As New List(Of cPlanCuenta)
+                Dim listaCuentas As List(Of cPlanCuenta)
                 listaCuentas = cuentasCtl.nfListaCuentas
                 ' With no accounts the form closes. The seeding sits in the Else branch, so none
                 ' of it runs, and GenData stays False, so this check repeats on the next start.
@@ -62,7 +61,7 @@ Partial Public Class x5AL
                 Else
                     'Moneda - Asigna Pesos
                     '////////////////////////////////////////
-                    Dim paramEmpresa As Object = New d3E5Yc.cParamGeneral
+                    Dim paramEmpresa As Object
                     Dim paramEmpresaCtl As Object = New d3E5Yc.cEmpresa
                     paramEmpresa = paramEmpresaCtl.nGet(1)
                     paramEmpresa.Moneda = "PES"
@@ -81,7 +80,7 @@ Partial Public Class x5AL
                     ' other value only rate 1 is active, and rates 3, 4 and 6 are always switched
                     ' off. The rate picked for each billing item and the value written to
                     ' parameter 24 follow this same split, so change them together.
-                    Dim alicuota As Object = New d3E5Yc.cDataUsuario
+                    Dim alicuota As Object
                     ' alicuota and alicuotaCtl are declared outside the Try blocks because the
                     ' billing items further down reuse them to copy the rate data.
                     Dim alicuotaCtl As Object = New d3E5Yc.cParametros
@@ -468,7 +467,7 @@ Partial Public Class x5AL
                             detalle.Moneda = "PES"
 
                             ' Leo  1 registro para poder tomar las cuentas default
-                            Dim cuentasDefault As Object = New d3E5Yc.cCategoria
+                            Dim cuentasDefault As Object
                             Dim cuentasDefaultCtl As Object = New d3E5Yc.cCategorias
                             ' Both billing items copy their four accounts from default-accounts
                             ' record "1"; Categoria "1" points at the same record.
@@ -513,7 +512,7 @@ Partial Public Class x5AL
                             detalle.Moneda = "PES"
 
                             ' Leo  1 registro para poder tomar las cuentas default
-                            Dim cuentasDefault As Object = New d3E5Yc.cCategoria
+                            Dim cuentasDefault As Object
                             Dim cuentasDefaultCtl As Object = New d3E5Yc.cCategorias
                             cuentasDefault = cuentasDefaultCtl.nGet("1")
                             detalle.Categoria = "1"
@@ -593,7 +592,7 @@ Partial Public Class x5AL
                     End Try
 
                     Try
-                        Dim parametro As Object = New d3E5Yc.cDataUsuario
+                        Dim parametro As Object
                         Dim parametroCtl As Object = New d3E5Yc.cParametros
                         ' Each parameter is updated only when found (Id <> 0); a missing one is
                         ' skipped, not created.
@@ -645,7 +644,7 @@ Partial Public Class x5AL
 
                     'Create User Perfiles 
                     Try
-                        Dim usuarioAdmin As Object = New d3E5Yc.cDataUsuario
+                        Dim usuarioAdmin As Object
                         Dim usuarioCtl As Object = New d3E5Yc.cParametros
                         ' User 999 gets branch "1", warehouse "1" and point of sale 99, all seeded
                         ' above.
@@ -673,13 +672,13 @@ Partial Public Class x5AL
 
                     If modoInstalacion = 2 Then
                         Try
-                            Dim param20 As Object = New d3E5Yc.cDataUsuario
+                            Dim param20 As Object
                             Dim param20Ctl As Object = New d3E5Yc.cParametros
                             param20 = param20Ctl.nGetParam(20, 999)
                             param20.V01 = "1"
                             resultado = param20Ctl.nMod(param20, MyGlobal.UserConnected, 0)
 
-                            Dim param27 As Object = New d3E5Yc.cDataUsuario
+                            Dim param27 As Object
                             Dim param27Ctl As Object = New d3E5Yc.cParametros
                             param27 = param27Ctl.nGetParam(27)
                             param27.V01 = "1"
