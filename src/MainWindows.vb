@@ -1,269 +1,135 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
 
+    Private Ingreso As Boolean = True
+    Private bActiva As Boolean = True
+    Private bAmbitoButtonLic As Boolean = False
+
+    Protected cPARSucursal As String = ""
+    Protected nPARPtoVta As Integer = 0
+    Protected cPARDeposito As String = ""
+    Protected cLinePARSucursal As String = ""
+    Protected nLinePARPtoVta As Integer = 0
+    Protected cLinePARDeposito As String = ""
+
+    Protected bProcAuto As Boolean = False
+    Protected bFinaliza As Boolean = False
+    Protected bActualiza As Boolean = False
+
+    Protected bLicenciaINACTIVA As Boolean = False
+
+    Dim pagSali
+    Dim ribConfGene
+    Dim ribConfVent
+    Dim ribConfInve
+    Dim butConfVentLoca
+    Dim butConfInveRubr
+    Dim butConfInveSubr
+    Dim butConfInveCate
+    Dim butConfInveUMed
+    Dim ribMaesVent
+    Dim ribMaesFina
+    Dim ribMaesInve
+    Dim butMaesVentCond
+    Dim butMaesInveMoPR
+    Dim butMaesCompProv
+    Dim ribTranVent
+    Dim butTranVentPedi
+    Dim butTranInveAjuI
+    Dim butTranTesoAjuP
+    Dim butTranTesoAjuN
+    Dim ribConsVent
+    Dim ribConsFina
+    Dim ribConsComp
+    Dim ribConsInve
+    Dim ribConsTeso
+    Dim butVentZona
+    Dim butConfVentVend
+    Dim butConfVentCana
+    Dim butConfVentLine
+    Dim butMaesVentCCT1
+    Dim butMaesVentCCT2
+    Dim butMaesVentCCT3
+    Dim butMenuTranPEDI, butTranCompFGas, butAcceMaesPrES, butMaesInvePrOUT, butTranFinaAsEr, butTranVentPedi2, butTranVentPedi3, butTranVentPrep, butMenuTranVent As Object
+
+    Private _
+    lblMainUsuario As Object, lblMainFecha As Object, lblResolution As Object,
+    lblMainEmpresa As Object, butConsTesoSCli As Object, butAcceConsSCli As Object, butTranTesoAj2N As Object, pagAcce As Object, pagConf As Object, pagProc As Object, lblMainVersion As Object, ribConfFina As Object, ribConfComp As Object, butConfGeneSucu As Object, butConfTesoCaja As Object, butConfInveCoAj As Object, butConfTesoCoAj As Object, butParaPara As Object, butConfGeneFEWS As Object, ribConfTeso As Object, butMaesInveProd As Object, butMaesInveDepo As Object, butMaesInveBarr As Object, butMaesInveImPR As Object, butImpClientes As Object, ribTranFina As Object, ribTranComp As Object, ribTranInve As Object, ribTranTeso As Object, butTranInveAjuE As Object, butTranInveTran As Object, butTranTesoReci As Object, butTranTesoDepo As Object, butConsInveStoc As Object, butConsTesoPCaj As Object, butConsTesoDisp As Object, butConfInveSCa1 As Object, butConfInveSCa2 As Object, butConfInveSCa3 As Object, butConfInveSCa4 As Object, butConfInveSCa5 As Object, butConfInveSCa6 As Object, butTranVentNCr1 As Object, butConsMercPend As Object, butConsMercPFac As Object, butConsMercRFac As Object, butMaesInvePrES As Object, butAcceMaesPrOUT As Object, butMaesFinaPCon As Object, butMaesFinaPFis As Object, butTranFinaAsie As Object, butConfInveTrf1 As Object, butSalir As Object, butTranVentAPos As Object, butTranVentANeg As Object
+
+
     ''' <summary>
-    ''' Applies the signed-in user's ribbon permissions in three ordered passes. User 999 skips
-    ''' every pass and keeps the full ribbon.
+    ''' Tests the saved connections, applies an optional command-line alias and loads the skin only
+    ''' when both saved connections answered the test.
     ''' </summary>
-    Private Sub nSetAccesoXususRibbonRib()
+    Public Sub VerificaConexion()
 
-        Dim oPrincipal = New cAccesosRibbon
+        Dim oConexion As New LANNOVIA_CONEX, bConexOk As Boolean = False, cConexPro As String = "", cConexMig As String = "", cResult As String
 
-        oPrincipal.nAsignaNroFormularioRibbon()
+        cConexPro = UFunc.UFunciones.LeeXML("cadena") : If String.IsNullOrEmpty(cConexPro) Then
+            cConexPro = UFunc.UFunciones.Encriptar(".\SQLExpress|sa|<password>|UltraNET|UltraNET")
 
-        Dim lAccesos As New List(Of Object)
+            Dim xFrmX7 As New frmConexion
+            xFrmX7.ShowDialog() : xFrmX7.Dispose() : xFrmX7 = Nothing
+        Else
+            ' A result of "0" means the connection test passed. Both the main and the "cadenamig"
+            ' connection must pass before bConexOk is set.
+            cResult = oConexion.nTestConexion(cConexPro) : If cResult = "0" Then
+                cConexMig = UFunc.UFunciones.LeeXML("cadenamig")
 
-        If MyGlobal.UserConnected <> 999 Then
-            lAccesos = oPrincipal.nObtieneRibAccesxUsuario(MyGlobal.UserConnected)
-            For Each pagina In MyRibbon.Pages
-                For Each sub_grupo In pagina.Groups
-                    For Each item In sub_grupo.ItemLinks
-                        With item.Item
-                            ' Only items that are currently shown are checked, so items already
-                            ' hidden stay hidden and are never shown again here.
-                            If .Visibility = DevExpress.XtraBars.BarItemVisibility.Always Then
-                                Dim itemName As String = .Name
-                                ' Any matching entry with Permiso 0 hides the item. With duplicate
-                                ' names, one 0 entry is enough, whatever the other entries hold.
-                                For Each p In lAccesos
-                                    If p.cName = itemName And p.Permiso = 0 Then
-                                        .Visibility = DevExpress.XtraBars.BarItemVisibility.Never
-                                        Exit For
-                                    End If
-                                Next
-                            End If
-                        End With
-
-                    Next
-                Next
-            Next
+                cResult = oConexion.nTestConexion(cConexMig) : If cResult = "0" Then bConexOk = True
+            End If
         End If
 
-        ' This pass must follow the item pass because it reads the item visibility that pass just
-        ' set.
-        If MyGlobal.UserConnected <> 999 Then
-            For Each pagina In MyRibbon.Pages
-                Dim itempage As Boolean = False
-                For Each sub_grupo In pagina.Groups
-                    Dim grupo As Boolean = False
-                    For Each item In sub_grupo.ItemLinks
-                        With item.Item
-                            ' Any item named "butSalir" makes butSalir visible again, even if the
-                            ' first pass hid it.
-                            If .Name = "butSalir" Then
-                                butSalir.Visibility = DevExpress.XtraBars.BarItemVisibility.Always
-                            End If
-                            If .Visibility = DevExpress.XtraBars.BarItemVisibility.Always Then
-                                grupo = True
-                            End If
-                        End With
-                    Next
-                    ' A group with no shown item is hidden. A page is hidden when none of its
-                    ' groups is visible, which includes groups hidden before this method ran.
-                    If grupo = False Then
-                        sub_grupo.Visible = False
-                    End If
-                    If sub_grupo.Visible = True Then
-                        itempage = True
-                    End If
+        If Not bConexOk Then Me.Close()
+        If IO.File.Exists("Datos.dll.config." & UFunc.UFunciones.ObtieneMachineName) Then oConexion.nLeeCambioConexion()
 
-                Next
-                If itempage = False Then
-                    pagina.Visible = False
+        ' Element 0 is the program path, so the alias is looked up in element 1.
+        Dim aArgum As String() = Environment.GetCommandLineArgs()
+        Dim oAlias As Object, oAliasCtl As New cAlias, cAliaPgm As String = ""
+
+        Try
+            ' With no argument, element 1 does not exist and the exception leaves the alias empty.
+            If aArgum(1).Length > 0 Then
+                cAliaPgm = aArgum(1)
+
+                ' Takes exactly 11 characters after the prefix, so "ALIAS:ABCDEFGHIJK" gives
+                ' "ABCDEFGHIJK". A shorter value throws, and the Catch clears the alias.
+                If cAliaPgm.Trim.Substring(0, 6) = "ALIAS:" Then cAliaPgm = cAliaPgm.Trim.Substring(6, 11)
+            End If
+        Catch ex As Exception : cAliaPgm = ""
+        End Try
+
+        If cAliaPgm.Trim.Length > 0 Then
+            oAlias = oAliasCtl.nGet(cAliaPgm)
+
+            ' An empty Codigo means the alias was not found, so nothing changes.
+            If oAlias.Codigo.Trim.Length > 0 Then
+                If oAlias.Conexion.Trim.Length > 0 Then
+                    oConexion.nSobreEscribeConn(oAlias.Conexion)
+
+                    ' Marks that the connection was replaced from the alias.
+                    bProcAuto = True
+                Else
+                    MsgBox("Falta Cadena de Conexión!!!")
                 End If
-            Next
-
+            End If
         End If
 
-        ' User 0 still gets the two passes above but skips the transaction menus. These checks
-        ' need Permiso = 1 exactly, while the first pass hid only on 0. So Permiso 2 keeps an item
-        ' there but hides it here.
-        If MyGlobal.UserConnected <> 999 And MyGlobal.UserConnected <> 0 Then
+        ' The setup-dialog path never sets bConexOk, so the skin is not loaded after it.
+        If bConexOk Then Me.CargaSkin()
 
-            Dim bEncontro As Boolean = False
-            Dim jRetorno As Object
-            jRetorno = lAccesos.Where(Function(p) p.IdForm = 20007).FirstOrDefault
-            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
-                bEncontro = True
-            Else
-                butTranVentAPos.Visibility = BarItemVisibility.Never
-            End If
-
-            jRetorno = lAccesos.Where(Function(p) p.IdForm = 20008).FirstOrDefault
-            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
-                bEncontro = True
-            Else
-                butTranVentANeg.Visibility = BarItemVisibility.Never
-            End If
-
-            ' The sales menu is hidden only when neither form 20007 nor 20008 grants access.
-            If bEncontro = False Then
-                butMenuTranVent.Visibility = BarItemVisibility.Never
-            End If
-
-            ' Reset so the sales-menu result does not keep the order menu visible.
-            bEncontro = False
-            jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi").FirstOrDefault
-            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
-                bEncontro = True
-            Else
-                butTranVentPedi.Visibility = BarItemVisibility.Never
-            End If
-
-            ' "butTranVentPedi2" and "butTranVentPedi3" hide nothing themselves. They only keep
-            ' butMenuTranPEDI visible.
-            jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi2").FirstOrDefault
-            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
-                bEncontro = True
-            End If
-
-            jRetorno = lAccesos.Where(Function(p) p.cName = "butTranVentPedi3").FirstOrDefault
-            If jRetorno IsNot Nothing AndAlso jRetorno.Permiso = 1 Then
-                bEncontro = True
-            End If
-            If bEncontro = False Then
-                butMenuTranPEDI.Visibility = BarItemVisibility.Never
-            End If
-
-        End If
-
-    End Sub
-    Private Sub RestrictionBoundLC11(sender As Object, e As Object)
-
-        ' The wait cursor covers the BoundLC call and is set back to Default once it returns.
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
-
-    End Sub
-    Private Sub RestrictionBoundLC12(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-
-        Dim sElemento As String = e.Item.Caption
-
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-
-
-    End Sub
-    Private Sub RestrictionBoundLC1(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-
-
-    End Sub
-    Private Sub RestrictionBoundLC2(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
-
-    End Sub
-    Private Sub RestrictionBoundLC3(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-    End Sub
-
-    Private Sub RestrictionBoundLC4(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
-
-    End Sub
-    Private Sub RestrictionBoundLC6(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-
-        Dim oForm As New Object
-
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-
-
-    End Sub
-    Private Sub RestrictionBoundLC7(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-
-        Dim oForm As New Object
-
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-
-
-    End Sub
-    Private Sub RestrictionBoundLC8(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-
-        Dim oForm As New Object
-
-        OpenChildForm(oForm, oForm.bAcceso)
-
-        Me.Cursor = Cursors.Default
-
-
-    End Sub
-    Private Sub RestrictionBoundLC9(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
-
-    End Sub
-    Private Sub RestrictionBoundLC10(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
-
-    End Sub
-    Private Sub RestrictionBoundLC5(sender As Object, e As Object)
-
-        Me.Cursor = Cursors.WaitCursor
-        Dim oForm As New Object
-        OpenChildForm(oForm, oForm.bAcceso)
-        Me.Cursor = Cursors.Default
+        Exit Sub
 
     End Sub
 
-    Private Sub InitializeComponent()
-        Me.SuspendLayout()
-        CreaRibbon()
-        '
-        'MainWindows
-        '
-        Me.ClientSize = New System.Drawing.Size(996, 715)
-        Me.Name = "MainWindows"
-        Me.IsMdiContainer = True
-        Me.Controls.Add(MyStatusBar)
-        Me.Controls.Add(MyRibbon)
-        AddHandler Me.Load, AddressOf StandarD2
-        AddHandler Me.KeyDown, AddressOf MainForm_KeyDown
-        Me.ResumeLayout(False)
+    Public Sub CargaSkin()
+
+        Dim cSkinNom As String = String.Empty
+
+        Funciones.CambiaSkins(cSkinNom)
 
     End Sub
+
 
 End Class

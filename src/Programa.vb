@@ -2,6 +2,6 @@ Public Module Programa
     Public Sub Main()
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
-        Application.Run(New x5AL)
+        Application.Run(New MainWindows)
     End Sub
 End Module

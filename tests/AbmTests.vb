@@ -2,7 +2,7 @@
 Public Class AbmTests
     Inherits ConBaseNueva
 
-    Private ReadOnly w As x5AL = Inicia("999", "999")
+    Private ReadOnly w As MainWindows = Inicia("999", "999")
 
     Private Function Abre() As frmABM
         Item(w, "butCondVenta").PerformClick()

@@ -97,7 +97,7 @@ Public Class DatosTests
         Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
         Try
             Dim w = Inicia("999", "999")
-            Invoca(w, "Actu_", New With {.Base1 = "UltraNET2", .Base2 = "UltraNET2"})
+            Invoca(w, "AplicaCambioEmpresa", New With {.Base1 = "UltraNET2", .Base2 = "UltraNET2"})
             w.Dispose()
             LANNOVIA_CONEX.Cadena = ""
             Inicia("999", "999")
@@ -117,7 +117,7 @@ Public Class DatosTests
         Dim grupo = CType(Campo(w, "MyRibbon").Pages(3).Groups, IEnumerable).Cast(Of Object).Single(Function(g) g.Name = "GruSTDiagnosticos")
         Assert.True(grupo.Visible)
         LANNOVIA_CONEX.Ejecuta("UPDATE Parametros SET V01 = '0' WHERE Id = 43")
-        Invoca(w, "g1W2Rc", "ButST")
+        Invoca(w, "ConectaItemsAddOn", "ButST")
         Assert.False(grupo.Visible)
         w.Cursor = Cursors.Hand
         Item(w, "ButSTClientes").PerformClick()
@@ -136,7 +136,7 @@ Public Class DatosTests
             Assert.True(w.IsDisposed)
             Assert.Equal(0, MyGlobal.UserConnected)
             Assert.Equal(".\SQLExpress|sa||UltraNET|UltraNET", UFunc.UFunciones.LeeXML("cadena"))
-            w = New x5AL
+            w = New MainWindows
             w.Show()
             Assert.Equal(999, MyGlobal.UserConnected)
             Assert.True(w.Visible)
@@ -147,11 +147,11 @@ Public Class DatosTests
 
     <Fact>
     Public Sub LosRecursosYFechasDeArchivo()
-        Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoca(New x5AL, "LeeStr", "falta.txt"))
+        Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() Invoca(New MainWindows, "LeeStr", "falta.txt"))
         Assert.IsType(Of IO.FileNotFoundException)(ex.InnerException)
         Dim cArchivo = IO.Path.GetTempFileName()
         IO.File.SetLastWriteTime(cArchivo, #2024-05-06 07:08:09#)
-        Assert.Equal(#2024-05-06 07:08:09#, Invoca(New x5AL, "Tn83", cArchivo))
+        Assert.Equal(#2024-05-06 07:08:09#, Invoca(New MainWindows, "ObtieneFechaModificacion", cArchivo))
         IO.File.Delete(cArchivo)
     End Sub
 End Class

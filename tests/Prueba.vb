@@ -80,21 +80,21 @@ Public Module Prueba
     End Sub
 
     ''' <summary>Opens the main window as the program does, answering the login dialog.</summary>
-    Public Function Inicia(ByVal cUsuario As String, ByVal cClave As String) As x5AL
+    Public Function Inicia(ByVal cUsuario As String, ByVal cClave As String) As MainWindows
         AlAbrir("frmLogin", Sub(f)
                                 f.Controls("txtUsuario").Text = cUsuario
                                 f.Controls("txtClave").Text = cClave
                                 Pulsa(f, "butAceptar")
                                 If f.Visible Then Pulsa(f, "butCancelar")
                             End Sub)
-        Dim w As New x5AL
+        Dim w As New MainWindows
         w.Show()
         Espera(200)
         Return w
     End Function
 
     ''' <summary>The ribbon item of that name, on any page.</summary>
-    Public Function Item(ByVal w As x5AL, ByVal cNombre As String) As DevExpress.XtraBars.BarItem
+    Public Function Item(ByVal w As MainWindows, ByVal cNombre As String) As DevExpress.XtraBars.BarItem
         For Each p In Campo(w, "MyRibbon").Pages
             For Each g In p.Groups
                 For Each l In g.ItemLinks

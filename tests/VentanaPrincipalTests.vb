@@ -15,7 +15,7 @@ Public Class VentanaPrincipalTests
                                 f.Controls("txtClave").Text = "999"
                                 Pulsa(f, "butAceptar")
                             End Sub)
-        Dim w As New x5AL
+        Dim w As New MainWindows
         w.Show()
         Assert.True(bRechazo)
         Assert.Equal(999, MyGlobal.UserConnected)
@@ -52,7 +52,7 @@ Public Class VentanaPrincipalTests
     <Fact>
     Public Sub LaEdicionExpressDejaSoloConfiguracion()
         Dim w = Inicia("999", "999")
-        Invoca(w, "i6ZB", 1)
+        Invoca(w, "AplicaEdicion", 1)
         Assert.Contains("(Express)", w.Text)
         Assert.False(Campo(w, "pagAcce").Visible)
         Assert.False(Campo(w, "pagProc").Visible)

@@ -1,4 +1,4 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     Private Sub Fq8k()
@@ -42,7 +42,7 @@ Partial Public Class x5AL
                 MyRibbon.Pages.Remove(pagSali)
                 MyRibbon.Pages.Add(pagSali)
 
-                Call g1W2Rc("ButST")
+                Call ConectaItemsAddOn("ButST")
             End If
             '------------------------------------------------------------------------
             '------------------------------------------------------------------------
@@ -58,7 +58,7 @@ Partial Public Class x5AL
                 MyRibbon.Pages.Remove(pagSali)
                 MyRibbon.Pages.Add(pagSali)
 
-                Call g1W2Rc("ButTN")
+                Call ConectaItemsAddOn("ButTN")
             End If
             objRibMaster = Nothing
 
@@ -73,7 +73,7 @@ Partial Public Class x5AL
                 MyRibbon.Pages.Remove(pagSali)
                 MyRibbon.Pages.Add(pagSali)
 
-                Call g1W2Rc("ButWM")
+                Call ConectaItemsAddOn("ButWM")
             End If
             objRibMaster = Nothing
 
@@ -89,7 +89,7 @@ Partial Public Class x5AL
                 MyRibbon.Pages.Remove(pagSali)
                 MyRibbon.Pages.Add(pagSali)
 
-                Call g1W2Rc("ButSF")
+                Call ConectaItemsAddOn("ButSF")
             End If
             objRibMaster = Nothing
             '------------------------------------------------------------------------
@@ -229,8 +229,8 @@ Partial Public Class x5AL
             v = objXx1.nAlt(objpp1, 999, 0)
             KeyPreview = True
             '----------------------------------------------------------
-            Call i6ZB(MyGlobal.Version)
-            Call t3P1()
+            Call AplicaEdicion(MyGlobal.Version)
+            Call CompletaCuentasDefault()
 
         Else
             If MyGlobal.UserConnected = 0 Then Me.Close() : Exit Sub

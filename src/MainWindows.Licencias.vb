@@ -1,4 +1,4 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
 #Region " MANEJO DE LICENCIAS "

@@ -1,4 +1,4 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -535,7 +535,6 @@ Partial Public Class x5AL
                     Try
                         Dim medioPago As Object = New d3E5Yc.cMedioPago
                         Dim medioPagoCtl As Object = New d3E5Yc.cMediosPago
-                        medioPago = New d3E5Yc.cMedioPago
                         cantidad = medioPagoCtl.nCount("EFECM")
                         If cantidad = 0 Then
                             medioPago.Codigo = "EFECM"

@@ -1,18 +1,18 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Read by g1W2Rc. It must hold the ribbon before that method runs.
+    ''' Read by ConectaItemsAddOn. It must hold the ribbon before that method runs.
     ''' </summary>
     Dim MyRibbon As Object
 
     Private Sub w5N6(ByVal sender As Object, ByVal e As Object)
-        ' The wait cursor stays on until t1PJ returns, so it covers both the settings read and the
-        ' access check.
+        ' The wait cursor stays on until OpenChildForm returns, so it covers both the settings read
+        ' and the access check.
         Me.Cursor = Cursors.WaitCursor
         ' Settings are read again on every click, so a branch, warehouse or terminal change made
         ' since startup is used when this form opens.
-        t5BF() ' Lee parámetros
+        LeeParametros() ' Lee parámetros
         Dim d1Forma As Object = New Object()
         OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
@@ -21,7 +21,7 @@ Partial Public Class x5AL
     Private Sub Kt60(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
         ' Reloaded before opening for the same reason as in w5N6.
-        t5BF() ' Lee parámetros
+        LeeParametros() ' Lee parámetros
         Dim d1Forma As Object = New Object()
         OpenChildForm(d1Forma, d1Forma.bAcceso)
         Me.Cursor = Cursors.Default
@@ -86,7 +86,7 @@ Partial Public Class x5AL
     ''' Reads settings 28, 29 and 30 of the connected user into the branch, warehouse and terminal
     ''' fields. Until this first runs, they stay Nothing and 0.
     ''' </summary>
-    Private Sub t5BF()
+    Private Sub LeeParametros()
         Dim RsParam As Object = New Object()
         RsParam = Funciones.GetParam(28, MyGlobal.UserConnected)
         cPARSucursal = RsParam.V01
@@ -227,7 +227,7 @@ Partial Public Class x5AL
         Me.Cursor = Cursors.Default
     End Sub
 
-    Private Sub g1W2Rc(ByVal cNombre As String)
+    Private Sub ConectaItemsAddOn(ByVal cNombre As String)
         Dim RsGtSt As Object = New Object()
         Dim Gp As Object = New cParametros()
         Dim bVisible As Boolean = False
@@ -252,7 +252,7 @@ Partial Public Class x5AL
             For Each oGroup In oPage.Groups
                 For Each oLink In oGroup.ItemLinks
                     oItem = oLink.Item
-                    If oItem.Name.StartsWith(cNombre) Then AddHandler CType(oItem, BarItem).ItemClick, AddressOf n5QMm7
+                    If oItem.Name.StartsWith(cNombre) Then AddHandler CType(oItem, BarItem).ItemClick, AddressOf ItemAddOn_Click
                 Next
                 If oGroup.Name = cGruSTDiagnosticos Then
                     oGroup.Visible = bVisible
@@ -263,14 +263,14 @@ Partial Public Class x5AL
 
     End Sub
 
-    Private Sub n5QMm7(ByVal sender As Object, ByVal e As Object)
+    Private Sub ItemAddOn_Click(ByVal sender As Object, ByVal e As Object)
 
         Me.Cursor = Cursors.WaitCursor
 
         ' The names are tested one after another and are not exclusive. A button matching none of
         ' them does nothing but still switches the cursor.
-        If e.Item.Name = "ButSTClientes" Then Lt29()
-        If e.Item.Name = "ButSTProductos" Then Ep5i()
+        If e.Item.Name = "ButSTClientes" Then AbreSTClientes()
+        If e.Item.Name = "ButSTProductos" Then AbreSTProductos()
 
         If e.Item.Name = "ButSTBienes" Then
 

@@ -4,7 +4,7 @@ Imports DevExpress.XtraBars.Ribbon
 ''' Designer part of the main window: the ribbon with its pages, groups and items, and the status
 ''' labels. Every item whose handler opens a screen or does its own work is wired here.
 ''' </summary>
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     Private ribAcce, ribProcVent, ribProcGene, ribSali As RibbonPageGroup

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Steps of the start and of the company switch that the other parts call by these names.
 ''' </summary>
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     ''' <summary>Start of the window: connection, licence, login and company data.</summary>
@@ -19,12 +19,12 @@ Partial Public Class x5AL
         LANNOVIA_CONEX.Abrir().Close()
     End Sub
 
-    Private Sub Lt29()
+    Private Sub AbreSTClientes()
         Dim frm As New STClientes
         OpenChildForm(frm, frm.bAcceso)
     End Sub
 
-    Private Sub Ep5i()
+    Private Sub AbreSTProductos()
         Dim frm As New STProductos
         OpenChildForm(frm, frm.bAcceso)
     End Sub

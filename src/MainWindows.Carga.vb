@@ -1,4 +1,4 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     Private Sub CargaDatosPrincipal()
@@ -11,9 +11,9 @@ Partial Public Class x5AL
         lblMainFecha.Caption = MyGlobal.FechaTrabajo
         lblResolution.Caption = "Resolucion Optima 1366x768 o superior. (Actual: " + MyGlobal.winWidth.ToString() + "x" + MyGlobal.winHeight.ToString() + ")"
 
-        Dim oEmpresa As New cDataEmpresa
-        Dim eGLOEmpresa As New cEmpresa
-        oEmpresa = eGLOEmpresa.nGet(MyGlobal.EmpresaUNI)
+        Dim oEmpresa As cDataEmpresa
+        Dim oEmpresaCtl As New cEmpresa
+        oEmpresa = oEmpresaCtl.nGet(MyGlobal.EmpresaUNI)
         lblMainEmpresa.Caption = oEmpresa.Denominacion
         MyGlobal.EmpresaDET = lblMainEmpresa.Caption
 
@@ -21,9 +21,9 @@ Partial Public Class x5AL
         oMiscellaneo.GeneraPermisosxUsuario(MyGlobal.Version)
 
         ' The global company is always record 1, not the EmpresaUNI company shown above.
-        MyGlobal.eGLOEmpresa = eGLOEmpresa.nGet(1)
+        MyGlobal.eGLOEmpresa = oEmpresaCtl.nGet(1)
     End Sub
-    Private Sub StandarD2(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' When set, the form closes without rebuilding permissions.
         If bActualiza Then
             Me.Close()
@@ -31,9 +31,9 @@ Partial Public Class x5AL
             EMPRESAS()
             Dim oMiscellaneo As New cMiscellaneous()
             oMiscellaneo.GeneraPermisosxUsuario(MyGlobal.Version)
-            Dim oEmpresa As New cDataEmpresa
-            Dim eGLOEmpresa As New cEmpresa
-            oEmpresa = eGLOEmpresa.nGet(1)
+            Dim oEmpresa As cDataEmpresa
+            Dim oEmpresaCtl As New cEmpresa
+            oEmpresa = oEmpresaCtl.nGet(1)
             ' Checked before the 48 case so one call advances at most one step: 48 becomes 49 and
             ' the form stays open, while 49 becomes 50, the form closes and the menu hiding below
             ' is skipped.
@@ -45,7 +45,7 @@ Partial Public Class x5AL
                 oEmpresa.Reproc = True
                 ' Saving the advanced value stops inherited permissions from being reassigned at
                 ' each start, since only 48 and 49 trigger it.
-                eGLOEmpresa.nMod(oEmpresa, 999, 0)
+                oEmpresaCtl.nMod(oEmpresa, 999, 0)
                 Me.Close()
             Else
                 If oEmpresa.Valor = 48 Then
@@ -54,7 +54,7 @@ Partial Public Class x5AL
                     oMaestro.AsignaPermisosModulosTransaccionalesHeredados()
                     oEmpresa.Valor = 49
                     oEmpresa.Reproc = True
-                    eGLOEmpresa.nMod(oEmpresa, 999, 0)
+                    oEmpresaCtl.nMod(oEmpresa, 999, 0)
                 End If
                 ' Applies only to edition 2 and never to user 999.
                 If MyGlobal.Version = 2 And MyGlobal.UserConnected <> 999 Then

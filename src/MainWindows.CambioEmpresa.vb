@@ -1,6 +1,6 @@
 Imports System.IO
 
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
 
@@ -16,11 +16,11 @@ Partial Public Class x5AL
     Private Sub ToolBarButton2_Click(ByVal sender As Object, ByVal e As Object)
 
 
-        Dim FSQL As New Object
-        FSQL = Funciones.GLOParam(30)
+        Dim oParam30 As Object
+        oParam30 = Funciones.GLOParam(30)
 
-        Dim eUsuario As New Object
-        Dim eReteConn As New Object
+        Dim eEntornoActual As Object
+        Dim eReteConn As Object
         Dim _eClsSql As New cEntornos
 
         Dim nRow = 0
@@ -28,12 +28,12 @@ Partial Public Class x5AL
 
         ' The company switch runs only when no child window is open and the V01 flag of parameter
         ' 30 is "1".
-        If MdiChildren.Count = 0 And FSQL.V01 = "1" Then
+        If MdiChildren.Count = 0 And oParam30.V01 = "1" Then
             nRow = _eClsSql.nCountTotalFilas
             ' With one or zero rows there is no other company to choose, so the dialog is skipped.
             If nRow > 1 Then
 
-                eUsuario = _eClsSql.nGetByIdSeleccionado(MyGlobal.MachineNAME)
+                eEntornoActual = _eClsSql.nGetByIdSeleccionado(MyGlobal.MachineNAME)
                 Dim eCnLogin = New eCnLogin
                 If eCnLogin.bAcceso = True Then
                     eCnLogin.ShowDialog()
@@ -41,13 +41,13 @@ Partial Public Class x5AL
                         eReteConn = eCnLogin.eReteConn
                         ' An Id of 0 means nothing was chosen, and the same Id as the current one
                         ' needs no rewrite.
-                        If eReteConn.Id > 0 And eUsuario.Id <> eReteConn.Id Then
+                        If eReteConn.Id > 0 And eEntornoActual.Id <> eReteConn.Id Then
                             eReteConn.Seleccionado = True
                             nAux = _eClsSql.nMod(eReteConn, 999, 0, True)
                             ' The message appears before the settings are rewritten; a rewrite that
                             ' fails then shows its error as well.
                             MessageBox.Show("Cambia CUIT a " + eReteConn.Detalle, "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            Actu_(eReteConn)
+                            AplicaCambioEmpresa(eReteConn)
                         End If
 
                     Catch ex As Exception
@@ -61,14 +61,13 @@ Partial Public Class x5AL
         End If
     End Sub
 
-    Private Sub Actu_(emComp)
+    Private Sub AplicaCambioEmpresa(eEntorno)
         Dim sSoucre1 = ""
         Dim miConfig = ""
-        Dim FSQL = ""
         Dim eConex As New System.Configuration.ExeConfigurationFileMap
         ' The config path follows the working directory, not the executable's folder.
-        Dim nCuit = Directory.GetCurrentDirectory().ToString
-        eConex.ExeConfigFilename = nCuit & "\Datos.dll.config"
+        Dim cDirectorio = Directory.GetCurrentDirectory()
+        eConex.ExeConfigFilename = cDirectorio & "\Datos.dll.config"
         ' Example: "Datos.dll.config" on machine PC01 becomes "Datos.dll.config.PC01".
         Dim FFConfigFilename As String = eConex.ExeConfigFilename + "." + UFunc.UFunciones.ObtieneMachineName
         ' The first run on a machine seeds its own file from the shared one, keeping only the
@@ -98,8 +97,8 @@ Partial Public Class x5AL
             ' throws.
             Dim sCarp As String() = sSoucre1.Split(New Char() {"|"c})
             ' Only fields 3 and 4 change to the company's databases; fields 0 to 2 are kept.
-            sCarp(3) = emComp.Base1
-            sCarp(4) = emComp.Base2
+            sCarp(3) = eEntorno.Base1
+            sCarp(4) = eEntorno.Base2
 
             miConfig = UFunc.UFunciones.Encriptar(sCarp(0) & "|" & sCarp(1) & "|" & sCarp(2) & "|" & sCarp(3) & "|" & sCarp(4))
             eFile2.Settings.Item("MySetBase").Value = miConfig
@@ -110,7 +109,7 @@ Partial Public Class x5AL
             nLeeCambioConexion.nLeeCambioConexion()
             Leer_CONEXIONES()
             _eClsSql_Open()
-            i6ZB(MyGlobal.Version)
+            AplicaEdicion(MyGlobal.Version)
         Catch ex As Exception
             MessageBox.Show(ex.Message, "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

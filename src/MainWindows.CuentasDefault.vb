@@ -1,4 +1,4 @@
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -6,66 +6,65 @@ Partial Public Class x5AL
     ''' field is only set when it is still 0 and the segment lookup returns an internal account
     ''' above 0, so values already set are never overwritten.
     ''' </summary>
-    Private Sub t3P1()
+    Private Sub CompletaCuentasDefault()
         Dim cRta As String = "0"
-        Dim o1 As Object = New Object
-        Dim o As Object = New cEmpresa
-        Dim o2 As Object = New Object
-        Dim o3 As Object = New cPlanCuentas
-        o1 = o.nGet(1)
+        Dim oEmpresa As Object
+        Dim oEmpresaCtl As Object = New cEmpresa
+        Dim oCuenta As Object
+        Dim oPlanCuentasCtl As Object = New cPlanCuentas
+        oEmpresa = oEmpresaCtl.nGet(1)
         ' A company number of 0 skips the company defaults, but the tax records below are still
         ' processed.
-        If o1.NroEmpresa > 0 Then
-            If o1.CtaDEU = 0 Then
-                o2 = o3.nGetByCtaSegmento("1.001.004.001.000.000.000.000.000")
-                If o2.CtaInterna > 0 Then
-                    o1.CtaDEU = o2.CtaInterna
+        If oEmpresa.NroEmpresa > 0 Then
+            If oEmpresa.CtaDEU = 0 Then
+                oCuenta = oPlanCuentasCtl.nGetByCtaSegmento("1.001.004.001.000.000.000.000.000")
+                If oCuenta.CtaInterna > 0 Then
+                    oEmpresa.CtaDEU = oCuenta.CtaInterna
                     ' Each default is saved as soon as it is set, so a later lookup that finds
                     ' nothing does not undo an earlier one.
-                    cRta = o.nMod(o1, 999, 0)
+                    cRta = oEmpresaCtl.nMod(oEmpresa, 999, 0)
                 End If
             End If
 
-            If o1.CtaPRO = 0 Then
-                o2 = o3.nGetByCtaSegmento("2.001.001.001.000.000.000.000.000")
-                If o2.CtaInterna > 0 Then
-                    o1.CtaPRO = o2.CtaInterna
-                    cRta = o.nMod(o1, 999, 0)
+            If oEmpresa.CtaPRO = 0 Then
+                oCuenta = oPlanCuentasCtl.nGetByCtaSegmento("2.001.001.001.000.000.000.000.000")
+                If oCuenta.CtaInterna > 0 Then
+                    oEmpresa.CtaPRO = oCuenta.CtaInterna
+                    cRta = oEmpresaCtl.nMod(oEmpresa, 999, 0)
                 End If
             End If
 
-            If o1.CtaGAS = 0 Then
-                o2 = o3.nGetByCtaSegmento("2.001.001.002.000.000.000.000.000")
-                If o2.CtaInterna > 0 Then
-                    o1.CtaGAS = o2.CtaInterna
-                    cRta = o.nMod(o1, 999, 0)
+            If oEmpresa.CtaGAS = 0 Then
+                oCuenta = oPlanCuentasCtl.nGetByCtaSegmento("2.001.001.002.000.000.000.000.000")
+                If oCuenta.CtaInterna > 0 Then
+                    oEmpresa.CtaGAS = oCuenta.CtaInterna
+                    cRta = oEmpresaCtl.nMod(oEmpresa, 999, 0)
                 End If
             End If
         End If
 
-        Dim Dim2 As Object = New Object
-        Dim Dim1 As Object = New cParametros
+        Dim oAlicuota As Object
+        Dim oAlicuotaCtl As Object = New cParametros
 
         ' Covers four records, 3, 4, 5 and 6. Records with CodAFIP = 0 keep their accounts
         ' untouched.
         For n = 3 To 6
-            Dim2 = New Object
-            Dim2 = Dim1.nGet(n)
-            If Dim2.CodAFIP <> 0 Then
-                If Dim2.CtaDebFiscal = 0 Then
+            oAlicuota = oAlicuotaCtl.nGet(n)
+            If oAlicuota.CodAFIP <> 0 Then
+                If oAlicuota.CtaDebFiscal = 0 Then
                     ' Debit and credit are checked separately, so a record missing only one of
                     ' them gets only that one filled.
-                    o2 = o3.nGetByCtaSegmento("2.001.005.001.001.000.000.000.000")
-                    If o2.CtaInterna > 0 Then
-                        Dim2.CtaDebFiscal = o2.CtaInterna
-                        cRta = Dim1.nMod(Dim2, 999, 0)
+                    oCuenta = oPlanCuentasCtl.nGetByCtaSegmento("2.001.005.001.001.000.000.000.000")
+                    If oCuenta.CtaInterna > 0 Then
+                        oAlicuota.CtaDebFiscal = oCuenta.CtaInterna
+                        cRta = oAlicuotaCtl.nMod(oAlicuota, 999, 0)
                     End If
                 End If
-                If Dim2.CtaCredFiscal = 0 Then
-                    o2 = o3.nGetByCtaSegmento("1.001.005.029.000.000.000.000.000")
-                    If o2.CtaInterna > 0 Then
-                        Dim2.CtaCredFiscal = o2.CtaInterna
-                        cRta = Dim1.nMod(Dim2, 999, 0)
+                If oAlicuota.CtaCredFiscal = 0 Then
+                    oCuenta = oPlanCuentasCtl.nGetByCtaSegmento("1.001.005.029.000.000.000.000.000")
+                    If oCuenta.CtaInterna > 0 Then
+                        oAlicuota.CtaCredFiscal = oCuenta.CtaInterna
+                        cRta = oAlicuotaCtl.nMod(oAlicuota, 999, 0)
                     End If
                 End If
             End If
@@ -143,14 +142,14 @@ Partial Public Class x5AL
     End Sub
     Private Sub Mm9x(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        Call t5BF()
+        Call LeeParametros()
         Dim f As Object = New Object
         Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub e9RM(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        Call t5BF()
+        Call LeeParametros()
         Dim f As Object = New Object
         Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
@@ -181,7 +180,7 @@ Partial Public Class x5AL
     ''' <summary>
     ''' Without access the window is never shown.
     ''' </summary>
-    Private Sub w3GT(ByVal formulario As System.Windows.Forms.Form, ByVal acceso As Boolean)
+    Private Sub MuestraFormulario(ByVal formulario As System.Windows.Forms.Form, ByVal acceso As Boolean)
         If acceso Then
             With formulario
                 ' Setting MdiParent makes the window open inside the main window instead of as a
@@ -243,7 +242,7 @@ Partial Public Class x5AL
     End Sub
     Private Sub g6DH(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        Call t5BF()
+        Call LeeParametros()
         Dim f As Object = New Object
         Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
@@ -251,7 +250,7 @@ Partial Public Class x5AL
 
     Private Sub Zc94(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        Call t5BF()
+        Call LeeParametros()
         Dim f As Object = New Object
         Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default
@@ -261,19 +260,19 @@ Partial Public Class x5AL
     ''' Uses late-bound Scripting.FileSystemObject through COM. GetFile raises an error when the
     ''' path does not exist, and this function does not catch it.
     ''' </summary>
-    Private Function Tn83(ByVal cArchivo As String) As DateTime
+    Private Function ObtieneFechaModificacion(ByVal cArchivo As String) As DateTime
         Dim fObj, f As Object
 
         fObj = CreateObject("Scripting.FileSystemObject")
         f = fObj.GetFile(cArchivo)
-        Tn83 = f.DateLastModified
+        ObtieneFechaModificacion = f.DateLastModified
         ' Releases the COM references once the date has been copied into the return value.
         f = Nothing
         fObj = Nothing
     End Function
     Private Sub Bj3t(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        Call t5BF()
+        Call LeeParametros()
         Dim f As Object = New Object
         Call OpenChildForm(f, f.bAcceso)
         Me.Cursor = Cursors.Default

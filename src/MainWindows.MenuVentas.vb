@@ -1,5 +1,5 @@
 Imports lannovia.d3EfSAL
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
@@ -11,24 +11,24 @@ Partial Public Class x5AL
     End Sub
     Private Sub butVacunas_Click(ByVal sender As Object, ByVal e As EventArgs)
         ' Each handler shows the wait cursor before the screen's constructor runs and restores it
-        ' after t1PJ returns. A constructor that does slow setup then shows a busy cursor.
+        ' after OpenChildForm returns. A constructor that does slow setup then shows a busy cursor.
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0421
         ' The access flag is read from the newly built screen itself and passed on with it, so the
         ' check uses that screen's own bAcceso.
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0518
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentacv_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0417
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentaControlNew_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -56,61 +56,61 @@ Partial Public Class x5AL
     Private Sub butColoc_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fac1201
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butColocPrecio_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Prs06191
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butPrecioPreferencial_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New Prs06111
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butNOtaCre_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0716
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butPedido_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New pvt1418
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butSuspension_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0410
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butModifica_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0719
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butAnulacion_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0924
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butCondVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New med03151
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butConsulta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New med7920c
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butVentaCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -133,34 +133,34 @@ Partial Public Class x5AL
     Private Sub butListEspCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New x5GA
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butTranVenta_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0721
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butTransCarne_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New fat0721_C
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butMedAuto_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        ' t5BF runs before the screen is constructed. Keep this order wherever the call appears.
-        t5BF()
+        ' LeeParametros runs before the screen is constructed. Keep this order wherever the call appears.
+        LeeParametros()
         Dim frm As New LibComUsers
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butMedAutoCobros_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New cfm01131
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butTranVentPedi_Click(ByVal sender As Object, ByVal e As Object)
@@ -170,7 +170,7 @@ Partial Public Class x5AL
         ' Name. Otherwise this line throws at run time before the cursor is reset.
         Dim itemName As String = e.Item.Name
 
-        t5BF()
+        LeeParametros()
 
 
         Dim param As New Object
@@ -191,7 +191,7 @@ Partial Public Class x5AL
                     tipoPedido = 0
             End Select
             Dim frm As New fatPedido
-            OpenChildForm(frm, CBool(frm.bAcceso))
+            OpenChildForm(frm, frm.bAcceso)
         Else
             ' The refusal replaces opening the screen. No order screen is built on this path.
             MessageBox.Show("No se permite generar PEDIDOS en circuito de facturacion sin entrega de mercaderias.", "ATENCION!", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -204,20 +204,20 @@ Partial Public Class x5AL
     End Sub
     Private Sub butPrecConstancia_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New ComPrecosProd7
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub butFarmaLotes_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim formData As New Object
         Dim formList As New Object
         Dim formId As Integer = 22
         Dim frm As Object
         formData = formList.nGet(formId)
-        ' Entry 22 is looked up after t5BF has already run, so the screen choice follows it.
+        ' Entry 22 is looked up after LeeParametros has already run, so the screen choice follows it.
         If formData.formref = 0 Then
             frm = New Object
         ElseIf formData.formref = 1 Then
@@ -228,7 +228,7 @@ Partial Public Class x5AL
     End Sub
     Private Sub MenuItem26_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
@@ -248,7 +248,7 @@ Partial Public Class x5AL
     Private Sub butPNC_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
         Dim frm As New vxYO
-        OpenChildForm(frm, CBool(frm.bAcceso))
+        OpenChildForm(frm, frm.bAcceso)
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem30_Click(ByVal sender As Object, ByVal e As EventArgs)
@@ -259,21 +259,21 @@ Partial Public Class x5AL
     End Sub
     Private Sub MenuItem31_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem32_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem33_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim formData As New Object
         Dim formList As New Object
         Dim formId As Integer = 28
@@ -290,35 +290,35 @@ Partial Public Class x5AL
     End Sub
     Private Sub MenuItem34_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem35_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem36_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem37_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default
     End Sub
     Private Sub MenuItem38_Click(ByVal sender As Object, ByVal e As EventArgs)
         Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New Object
         OpenChildForm(frm, CBool(frm.bAcceso))
         Cursor = Cursors.Default

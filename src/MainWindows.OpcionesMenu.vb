@@ -1,5 +1,4 @@
-Imports d3E5Yc
-Partial Class x5AL
+Partial Class MainWindows
     Inherits System.Windows.Forms.Form
 
 

@@ -2,14 +2,14 @@ Imports System.IO
 Imports System.Reflection
 
 
-Partial Public Class x5AL
+Partial Public Class MainWindows
     Inherits Form
 
     Private Sub MenuQV49G8T2_Click(ByVal sender As Object, ByVal e As Object)
         ' The wait cursor stays on while the form is constructed and its access is checked.
         Me.Cursor = Cursors.WaitCursor
-        ' t5BF runs before the form is constructed. The same order is used for XSL9 and pruef.
-        t5BF()
+        ' LeeParametros runs before the form is constructed. The same order is used for XSL9 and pruef.
+        LeeParametros()
         Dim frm As New qV49G8T2
         OpenChildForm(frm, frm.bAcceso)
         Me.Cursor = Cursors.Default
@@ -17,7 +17,7 @@ Partial Public Class x5AL
 
     Private Sub MenuXSL9_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New XSL9
         OpenChildForm(frm, frm.bAcceso)
         Me.Cursor = Cursors.Default
@@ -200,7 +200,7 @@ Partial Public Class x5AL
     End Sub
     Private Sub MenuPruef_Click(ByVal sender As Object, ByVal e As Object)
         Me.Cursor = Cursors.WaitCursor
-        t5BF()
+        LeeParametros()
         Dim frm As New pruef
         OpenChildForm(frm, frm.bAcceso)
         Me.Cursor = Cursors.Default

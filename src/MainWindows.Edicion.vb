@@ -1,7 +1,7 @@
-Partial Class x5AL
+Partial Class MainWindows
     Inherits System.Windows.Forms.Form
 
-    Public Sub i6ZB(edicion As Integer)
+    Public Sub AplicaEdicion(edicion As Integer)
         If bFinaliza = False Then
 
             Me.Text = "UltraNET - Sistema Central de Administración."
