@@ -69,8 +69,8 @@ Partial Public Class MainWindows
         cConexPro = UFunc.UFunciones.LeeXML("cadena") : If String.IsNullOrEmpty(cConexPro) Then
             cConexPro = UFunc.UFunciones.Encriptar(".\SQLExpress|sa|<password>|UltraNET|UltraNET")
 
-            Dim xFrmX7 As New frmConexion
-            xFrmX7.ShowDialog() : xFrmX7.Dispose() : xFrmX7 = Nothing
+            Dim frmConex As New frmConexion
+            frmConex.ShowDialog() : frmConex.Dispose() : frmConex = Nothing
         Else
             ' A result of "0" means the connection test passed. Both the main and the "cadenamig"
             ' connection must pass before bConexOk is set.

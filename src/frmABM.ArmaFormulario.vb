@@ -6,17 +6,17 @@ Partial Public Class frmABM
         Dim nPostAux As Integer
         Dim nPostPart As Integer
 
-        Dim nPage As Integer
+        Dim nNivel As Integer
         Dim i As Integer
         ' Tries layout levels from nFORMEmp down to 0 and keeps the first one that returns rows.
-        ' If none returns rows, nPage stays 0 and dtControles is the empty table from level 0.
+        ' If none returns rows, nNivel stays 0 and dtControles is the empty table from level 0.
         For i = nFORMEmp To 0 Step -1
 
             ' Both arguments are encrypted before they are passed to nArmaForm.
             dsControles = loader.nArmaForm(UFunc.UFunciones.Encriptar(i.ToString), UFunc.UFunciones.Encriptar(nCueFORMNro.ToString))
             dtControles = dsControles.Tables(0)
             If dtControles.Rows.Count > 0 Then
-                nPage = i
+                nNivel = i
                 Exit For
             End If
         Next
@@ -273,12 +273,12 @@ Partial Public Class frmABM
 
                     Case "COMBO"
                         bRadGrupo = False
-                        Dim CheckGrilla = New DevExpress.XtraEditors.LookUpEdit
-                        CheckGrilla.TabIndex = dr("orden")
-                        CheckGrilla.Left = dr("posleft")
-                        CheckGrilla.Top = nPostAux
-                        CheckGrilla.Width = dr("poswidth")
-                        CheckGrilla.Name = dr("campo")
+                        Dim Combo = New DevExpress.XtraEditors.LookUpEdit
+                        Combo.TabIndex = dr("orden")
+                        Combo.Left = dr("posleft")
+                        Combo.Top = nPostAux
+                        Combo.Width = dr("poswidth")
+                        Combo.Name = dr("campo")
 
                         Try
                             If dr("ev_pre") = 1 Then
@@ -301,8 +301,8 @@ Partial Public Class frmABM
 
                         Try
                             If dr("isreadonly") = 1 Then
-                                CheckGrilla.Properties.ReadOnly = True
-                                PintaControl(CheckGrilla)
+                                Combo.Properties.ReadOnly = True
+                                PintaControl(Combo)
                             End If
                         Catch ex As Exception
                             dr("isreadonly") = "0"
@@ -311,20 +311,20 @@ Partial Public Class frmABM
                         ' Popup settings are optional. If they fail, the list is still added with
                         ' its defaults.
                         Try
-                            CheckGrilla.Properties.BestFitMode = DevExpress.XtraEditors.Controls.BestFitMode.BestFitResizePopup
-                            CheckGrilla.Properties.PopupSizeable = True
-                            CheckGrilla.Properties.PopupFormMinSize = New System.Drawing.Size(400, 100)
+                            Combo.Properties.BestFitMode = DevExpress.XtraEditors.Controls.BestFitMode.BestFitResizePopup
+                            Combo.Properties.PopupSizeable = True
+                            Combo.Properties.PopupFormMinSize = New System.Drawing.Size(400, 100)
                         Catch ex As Exception
 
                         End Try
 
                         Select Case iPage
                             Case 1
-                                xPage1.Controls.Add(CheckGrilla)
+                                xPage1.Controls.Add(Combo)
                             Case 2
-                                xPage2.Controls.Add(CheckGrilla)
+                                xPage2.Controls.Add(Combo)
                             Case 3
-                                xPage3.Controls.Add(CheckGrilla)
+                                xPage3.Controls.Add(Combo)
                         End Select
 
                         AgregaEtiqueta(dr("leftlabel"), nPostAux, dr("orden"), dr("label"), dr("isreq"), "", iPage)
@@ -389,7 +389,7 @@ Partial Public Class frmABM
 
         ' The grid query uses the layout level found above, together with nFORMNro rather than
         ' nCueFORMNro.
-        sQueryGrilla = loader.nArmaQueryGrilla(UFunc.UFunciones.Encriptar(nPage.ToString), UFunc.UFunciones.Encriptar(nFORMNro.ToString))
+        sQueryGrilla = loader.nArmaQueryGrilla(UFunc.UFunciones.Encriptar(nNivel.ToString), UFunc.UFunciones.Encriptar(nFORMNro.ToString))
     End Sub
 
 End Class

@@ -141,8 +141,8 @@ Partial Public Class frmABM
     ''' page 2 and one on page 3.
     ''' </summary>
     Private Sub MostrarFrames()
-        Dim NuevoFrame As New DevExpress.XtraEditors.SimpleButton
-        With NuevoFrame
+        Dim NuevoBoton As New DevExpress.XtraEditors.SimpleButton
+        With NuevoBoton
             .Left = butAceptar.Left - 100
             .Top = butAceptar.Top
             .Width = butAceptar.Width
@@ -151,9 +151,9 @@ Partial Public Class frmABM
             .Text = "Siguiente->"
             .Anchor = butAceptar.Anchor
         End With
-        xPage2.Controls.Add(NuevoFrame)
-        NuevoFrame = New DevExpress.XtraEditors.SimpleButton
-        With NuevoFrame
+        xPage2.Controls.Add(NuevoBoton)
+        NuevoBoton = New DevExpress.XtraEditors.SimpleButton
+        With NuevoBoton
             .Left = butAceptar.Left - 100
             .Top = butAceptar.Top
             .Width = butAceptar.Width
@@ -162,7 +162,7 @@ Partial Public Class frmABM
             .Text = "<-Anterior"
             .Anchor = butAceptar.Anchor
         End With
-        xPage3.Controls.Add(NuevoFrame)
+        xPage3.Controls.Add(NuevoBoton)
     End Sub
 
     Public Overridable Sub FormOnKey(sender As Object, e As EventArgs)

@@ -284,9 +284,6 @@ Partial Public Class frmABM
 
     Public Overridable Sub ConfiguraControlesAdicionales()
 
-        Dim obj1 As Object = Nothing
-        Dim obj2 As Object = Nothing
-
     End Sub
 
 End Class
