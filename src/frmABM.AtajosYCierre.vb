@@ -140,7 +140,7 @@ Partial Public Class frmABM
     ''' Both buttons take the accept button's size and anchor and sit 100 px to its left, one on
     ''' page 2 and one on page 3.
     ''' </summary>
-    Private Sub MostrarFrames()
+    Private Sub AgregaBotonesPagina()
         Dim NuevoBoton As New DevExpress.XtraEditors.SimpleButton
         With NuevoBoton
             .Left = butAceptar.Left - 100

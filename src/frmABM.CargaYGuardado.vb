@@ -2,7 +2,7 @@ Partial Public Class frmABM
 
     ' After the form loads: footer, record buttons, columns, selection, skin, saved view and list
     ' page; then the focus handlers of the fields built from the layout rows, the action of its
-    ' buttons and the page buttons of MostrarFrames.
+    ' buttons and the page buttons of AgregaBotonesPagina.
     Public Overridable Sub ConfiguraFormCargado()
         GeneraFooter()
         t9WMs17(GridView1.RowCount)
@@ -24,7 +24,7 @@ Partial Public Class frmABM
                     AddHandler ctl.Leave, AddressOf CheckFecha_Leave
                 Case "COMBO"
                     AddHandler ctl.Enter, AddressOf Combo_Enter
-                    AddHandler ctl.Leave, AddressOf ControlFoco
+                    AddHandler ctl.Leave, AddressOf Combo_Leave
                 Case "BUTON"
                     AddHandler ctl.Click, AddressOf AccionEvento
             End Select

@@ -172,7 +172,7 @@ Partial Public Class frmABM
     End Sub
     Private Sub btActualizarEstructura_Click(ByRef pObj As Object)
     End Sub
-    Public Overridable Sub cmdAccesoGrid_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs)
+    Public Overridable Sub gDatos_Paint(sender As Object, e As System.Windows.Forms.PaintEventArgs)
         Try
             ' Runs on every repaint, so failures are swallowed rather than shown. The count comes
             ' from the first view only.

@@ -189,11 +189,11 @@ Partial Public Class frmABM
         AddHandler Me.Resize, AddressOf Form_Resize
         AddHandler Me.GridView1.DoubleClick, AddressOf GridView1_DoubleClick
         AddHandler Me.GridView1.KeyDown, AddressOf ShortCutsAbm_General
-        AddHandler Me.gDatos.Paint, AddressOf cmdAccesoGrid_Paint
+        AddHandler Me.gDatos.Paint, AddressOf gDatos_Paint
         AddHandler Me.butAgregar.Click, AddressOf AgregarRegistro
         AddHandler Me.butEditar.Click, AddressOf ModificarRegistro
         AddHandler Me.butBorrar.Click, AddressOf EliminarRegistro
-        AddHandler Me.butExportar.Click, AddressOf ShowMenu1
+        AddHandler Me.butExportar.Click, AddressOf MuestraMenuExportar
         AddHandler Me.butRefrescar.Click, AddressOf RefrescarDatos
         AddHandler Me.butImprimir.Click, AddressOf ImprimirFormulario
         AddHandler Me.butOpcionVistas.Click, AddressOf MuestraMenuVista

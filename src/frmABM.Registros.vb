@@ -2,7 +2,7 @@ Imports System.ComponentModel
 
 Partial Public Class frmABM
 
-    Public Overridable Sub ControlFoco(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Overridable Sub Combo_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Dim cCtrl As String = sender.name, obj As Object = Nothing
 
@@ -254,7 +254,7 @@ Partial Public Class frmABM
 
     End Sub
 
-    Public Overridable Sub ShowMenu1(ByVal sender As Object, ByVal e As EventArgs)
+    Public Overridable Sub MuestraMenuExportar(ByVal sender As Object, ByVal e As EventArgs)
 
         Dim cms As New ContextMenuStrip
         cms.Items.Add("XLSX").Name = "btnExport_XLSX"

@@ -205,7 +205,7 @@ Partial Public Class frmABM
         PicAdjunto.Visible = bAdjuntos
 
         If bPage3 Then
-            MostrarFrames()
+            AgregaBotonesPagina()
         End If
 
 
